@@ -644,11 +644,11 @@ Partial Public Class Form1
 
                 'スクリーン座標をSplitContainer4.Panel2のクライアント座標に変換
                 Dim afterPoint As Point = SplitContainer4.Panel2.PointToClient(PictureBox1.PointToScreen(New Point(e.X, e.Y)))
-                If FuncJudgementMouseCursorOnFormTop(afterPoint.X, afterPoint.Y) Then
+                If Module7.FuncJudgementMouseCursorOnFormTop(afterPoint.X, afterPoint.Y) Then
                     If SplitContainer4.Panel2.Width >= 220 OrElse SplitContainer4.Panel2.Height > 50 Then
                         CaptureControl2(Me)
                     End If
-                    FuncMoveSlideForm()
+                    Module7.FuncMoveSlideForm()
                 Else
                     ' With the cursor away from the top edge, PictureBox2 is parked 40 pixels
                     ' above the panel, centred. For example, a panel 800 wide and a box 100 wide

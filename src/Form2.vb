@@ -433,10 +433,10 @@ CleanUp:
 		End If
 
 		Dim ptMouceCursorPosition2 As Point = Me.PointToClient(f2.PictureBox1.PointToScreen(New Point(e.X, e.Y)))
-		If FuncJudgementMouseCursorOnFormTop(ptMouceCursorPosition2.X, ptMouceCursorPosition2.Y) Then
-			FuncMoveSlideForm()
+		If Module4.FuncJudgementMouseCursorOnFormTop(ptMouceCursorPosition2.X, ptMouceCursorPosition2.Y) Then
+			Module4.FuncMoveSlideForm()
 		Else
-			FuncDisplayTranslucentForm()
+			Module4.FuncDisplayTranslucentForm()
 		End If
 	End Sub
 

@@ -1,0 +1,137 @@
+Imports System.Threading
+Imports System.Reflection
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs the viewer in this process on one UI thread with its own message loop, as the program
+''' joins it: Form1's default instance, f2 and f3. Tests call into that thread and answer the
+''' message boxes and dialogs that the program opens. The runner's first argument, the test
+''' assembly, reaches the program as a start file that is no picture, so each start also answers
+''' the program's two messages for it.
+''' </summary>
+Friend Module Viewer
+    Private ctl As Control
+    Public ReadOnly StartDir As String = Application.StartupPath
+    Public ReadOnly Messages As New List(Of String)
+
+    Private Sub EnsureThread()
+        If ctl IsNot Nothing Then Return
+        Dim ready As New ManualResetEvent(False)
+        Dim t As New Thread(Sub()
+                                ctl = New Control()
+                                ctl.CreateControl()
+                                ready.Set()
+                                Application.Run()
+                            End Sub)
+        t.IsBackground = True
+        t.SetApartmentState(ApartmentState.STA)
+        t.Start()
+        ready.WaitOne()
+    End Sub
+
+    Public Function Ui(Of T)(ByVal f As Func(Of T)) As T
+        EnsureThread()
+        Return CType(ctl.Invoke(f), T)
+    End Function
+
+    Public Sub Ui(ByVal a As Action)
+        EnsureThread()
+        ctl.Invoke(a)
+    End Sub
+
+    ''' <summary>Runs a on the UI thread without waiting, for calls that open a modal window.</summary>
+    Public Sub Later(ByVal a As Action)
+        EnsureThread()
+        ctl.BeginInvoke(a)
+    End Sub
+
+    Public Function WaitFor(ByVal cond As Func(Of Boolean), Optional ByVal ms As Integer = 20000) As Boolean
+        Dim sw As Stopwatch = Stopwatch.StartNew()
+        Do
+            If Ui(cond) Then Return True
+            If sw.ElapsedMilliseconds > ms Then Return False
+            Thread.Sleep(50)
+        Loop
+    End Function
+
+    ''' <summary>Lets the program's timers and workers run for ms milliseconds.</summary>
+    Public Sub Pump(Optional ByVal ms As Integer = 500)
+        Thread.Sleep(ms)
+        Ui(Sub() Application.DoEvents())
+    End Sub
+
+    Public Function ModalForm() As Form
+        Return Ui(Function() Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible))
+    End Function
+
+    ''' <summary>
+    ''' Waits for a modal window, closes it with result and returns its message (a message box's
+    ''' text, else the window's title).
+    ''' </summary>
+    Public Function Answer(Optional ByVal result As DialogResult = DialogResult.OK) As String
+        Dim f As Form = Nothing
+        If Not WaitFor(Function() ModalForm() IsNot Nothing) Then Return Nothing
+        f = ModalForm()
+        Return Ui(Function()
+                      Dim fi As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                      Dim text As String = If(fi Is Nothing, f.Text, CStr(fi.GetValue(f)))
+                      f.DialogResult = result
+                      Return text
+                  End Function)
+    End Function
+
+    ''' <summary>Runs a, which opens one or more message boxes, and answers each with OK.</summary>
+    Public Function AnswerAll(ByVal a As Action, Optional ByVal result As DialogResult = DialogResult.OK) As List(Of String)
+        Dim done As Boolean = False
+        Later(Sub()
+                  Try
+                      a()
+                  Finally
+                      done = True
+                  End Try
+              End Sub)
+        Dim texts As New List(Of String)
+        Do
+            If WaitFor(Function() done OrElse ModalForm() IsNot Nothing) AndAlso Not done Then
+                texts.Add(Answer(result))
+            Else
+                Exit Do
+            End If
+        Loop
+        Return texts
+    End Function
+
+    Public ReadOnly Property Main As Form1
+        Get
+            Return Y20230217vb_picture_viewer.My.MyProject.Forms.Form1
+        End Get
+    End Property
+
+    Private started As Boolean
+
+    ''' <summary>Starts the viewer once, on a fresh program folder, unless a test already did.</summary>
+    Public Sub Start()
+        If started AndAlso Ui(Function() Main.Visible) Then Return
+        If Not started Then
+            File.Delete(Path.Combine(StartDir, "settings.config"))
+            File.Delete(Path.Combine(StartDir, "TreeView.xml"))
+        End If
+        started = True
+        Messages.Clear()
+        Messages.AddRange(AnswerAll(Sub() Main.Show()))
+        WaitFor(Function() Main.ListBox2 IsNot Nothing AndAlso Not BackCollectFilePath.IsBusy)
+    End Sub
+
+    ''' <summary>A new folder under the temp folder holding the given pictures, count of each.</summary>
+    Public Function MakeFolder(ByVal ParamArray names As String()) As String
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "viewer" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Directory.CreateDirectory(dir)
+        For i As Integer = 0 To names.Length - 1
+            Using bmp As New Bitmap(20 + i, 10 + i)
+                bmp.Save(Path.Combine(dir, names(i)), Imaging.ImageFormat.Png)
+            End Using
+        Next
+        Return dir
+    End Function
+End Module
