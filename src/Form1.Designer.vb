@@ -62,7 +62,12 @@ Partial Class Form1
         CType(Me.SplitContainer4, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).BeginInit()
-        Me.SuspendLayout()
+        ' The form is laid out from the outside in, so each SplitContainer has its final size
+        ' before its SplitterDistance is set.
+        Me.ClientSize = New System.Drawing.Size(984, 561)
+        Me.Controls.Add(Me.SplitContainer1)
+        Me.Controls.Add(Me.StatusStrip1)
+        Me.Controls.Add(Me.MenuStrip1)
         '
         'MenuStrip1
         '
@@ -97,19 +102,18 @@ Partial Class Form1
         '
         Me.SplitContainer1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainer1.Name = "SplitContainer1"
-        Me.SplitContainer1.Size = New System.Drawing.Size(984, 514)
         Me.SplitContainer1.SplitterDistance = 200
         Me.SplitContainer1.Panel1.Controls.Add(Me.SplitContainer3)
         Me.SplitContainer1.Panel2.Controls.Add(Me.SplitContainer2)
         '
         'SplitContainer3
         '
-        Me.SplitContainer3.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainer3.Orientation = System.Windows.Forms.Orientation.Horizontal
-        Me.SplitContainer3.FixedPanel = System.Windows.Forms.FixedPanel.Panel2
+        Me.SplitContainer3.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainer3.Name = "SplitContainer3"
-        Me.SplitContainer3.Size = New System.Drawing.Size(200, 514)
-        Me.SplitContainer3.SplitterDistance = 334
+        Me.SplitContainer3.FixedPanel = System.Windows.Forms.FixedPanel.None
+        Me.SplitContainer3.SplitterDistance = Me.SplitContainer3.Height - 180
+        Me.SplitContainer3.FixedPanel = System.Windows.Forms.FixedPanel.Panel2
         Me.SplitContainer3.Panel1.Controls.Add(Me.DriveListBox1)
         Me.SplitContainer3.Panel1.Controls.Add(Me.DirListBox1)
         Me.SplitContainer3.Panel2.Controls.AddRange(New System.Windows.Forms.Control() {Me.Button1, Me.ComboBox1, Me.Button2, Me.Button3, Me.Button4, Me.ComboBox2, Me.CheckBox1, Me.CheckBox2})
@@ -121,7 +125,6 @@ Partial Class Form1
         '
         Me.SplitContainer2.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainer2.Name = "SplitContainer2"
-        Me.SplitContainer2.Size = New System.Drawing.Size(780, 514)
         Me.SplitContainer2.SplitterDistance = 200
         Me.SplitContainer2.Panel1.Controls.Add(Me.TreeView1)
         Me.SplitContainer2.Panel2.Controls.Add(Me.SplitContainer4)
@@ -132,7 +135,6 @@ Partial Class Form1
         Me.SplitContainer4.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainer4.Orientation = System.Windows.Forms.Orientation.Horizontal
         Me.SplitContainer4.Name = "SplitContainer4"
-        Me.SplitContainer4.Size = New System.Drawing.Size(576, 514)
         Me.SplitContainer4.SplitterDistance = 257
         Me.SplitContainer4.Panel1.Controls.AddRange(New System.Windows.Forms.Control() {Me.ListView1, Me.ListView2, Me.ListView3, Me.ListBox1, Me.ListBox2})
         Me.SplitContainer4.Panel2.Controls.AddRange(New System.Windows.Forms.Control() {Me.PictureBox2, Me.Label1, Me.PictureBox1})
@@ -151,10 +153,6 @@ Partial Class Form1
         '
         Me.AllowDrop = True
         Me.KeyPreview = True
-        Me.ClientSize = New System.Drawing.Size(984, 561)
-        Me.Controls.Add(Me.SplitContainer1)
-        Me.Controls.Add(Me.StatusStrip1)
-        Me.Controls.Add(Me.MenuStrip1)
         Me.MainMenuStrip = Me.MenuStrip1
         Me.Name = "Form1"
         Me.Text = "Form1"
@@ -168,8 +166,6 @@ Partial Class Form1
         CType(Me.SplitContainer4, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).EndInit()
-        Me.ResumeLayout(False)
-        Me.PerformLayout()
 
     End Sub
 
