@@ -585,11 +585,11 @@ Partial Public Class Form1
     End Function
 
     Private Sub Timer3_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer3.Tick
-        Timer1_Tick(sender, e)
+        Module7.Timer1_Tick(sender, e)
     End Sub
 
     Private Sub Timer4_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer4.Tick
-        Timer2_Tick(sender, e)
+        Module7.Timer2_Tick(sender, e)
     End Sub
 
     Private Sub PictureBox1_PreviewKeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles PictureBox1.PreviewKeyDown

@@ -273,7 +273,7 @@ CleanUp:
 	''' <param name="e"></param>
 	''' <remarks></remarks>
 	Private Sub Form2_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
-		If flagForm3CheckBox5 Then
+		If appSettings.flagForm3CheckBox5 Then
 			FuncPictureSizeFitWindowSizeOnForm2()
 		End If
 		form2Height = Me.Height		'Form2の高さを取得

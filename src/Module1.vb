@@ -2,9 +2,10 @@ Imports System.IO
 Imports System.Runtime.InteropServices
 
 Module Module1
+    ' appSettings comes first: Form2 reads it while its constructor sizes the window.
+    Public appSettings As New Settings
     Public f2 As New Form2()
     Public f3 As New Form3()
-    Public appSettings As New Settings
     Public flagForm2Open As Boolean = False
     Public strCurrentFolderPath As String
     Public strOldCurrentFolderPath As String
@@ -409,7 +410,7 @@ Module Module1
     End Function
     ''' <summary>
     ''' For "C:\a\b.png", LastIndexOf = 4 and len = 10 - 4 - 1 = 5, so "b.png". A path without a
-    ''' backslash is returned whole. Nothing returns a fixed marker string instead of throwing.
+    ''' backslash or slash is returned whole. Nothing returns a fixed marker string instead of throwing.
     ''' </summary>
     Public Function FuncGetEndName(ByRef str As String) As String
         Dim len As Integer
@@ -418,7 +419,7 @@ Module Module1
             Return "nofile_nofile_nofile2023"
         End If
 
-        len = str.LastIndexOf("\")
+        len = Math.Max(str.LastIndexOf("\"), str.LastIndexOf("/"))
         len = str.Length - len - 1
         Return Right(str, len)
     End Function

@@ -287,8 +287,8 @@ Module Module5
     End Sub
 
     Public Sub 開くctMenuStripf1_1_Click(sender As Object, e As EventArgs)
-        ' For pictures, ToolTipText holds the file's full path.
-        f2.ShowPicture(Form1.TreeView1.SelectedNode.ToolTipText())
+        ' Opens the picture the way a double-click on the node does.
+        Form1.TreeView1_NodeMouseDoubleClick(sender, New TreeNodeMouseClickEventArgs(Form1.TreeView1.SelectedNode, MouseButtons.Left, 2, 0, 0))
     End Sub
 
     Public Sub 上に移動するctMenuStripf1_1_Click(sender As Object, e As EventArgs)

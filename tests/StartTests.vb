@@ -1,7 +1,7 @@
 Public Class StartTests
     <Fact>
     Public Sub FirstStartCreatesSettingsAndFavouritesAndSecondStartReadsThem()
-        Start()
+        Start(fresh:=True)
         Assert.Contains(Messages, Function(m) m.Contains("settings.config"))
         Assert.Contains(Messages, Function(m) m.Contains("TreeView.xml"))
         Assert.True(File.Exists(Path.Combine(StartDir, "settings.config")))
@@ -9,7 +9,7 @@ Public Class StartTests
         Assert.Equal(StartDir, Ui(Function() Main.DirListBox1.Path))
 
         Ui(Sub() Main.Width = 900)
-        AnswerAll(Sub() Main.Close())
+        Quit()
         Start()
         Assert.DoesNotContain(Messages, Function(m) m.Contains("見つからない"))
         Assert.Equal(900, Ui(Function() Main.Width))

@@ -102,26 +102,57 @@ Friend Module Viewer
         Return texts
     End Function
 
+    ''' <summary>Raises a control's event as Windows Forms does, through its protected On method.</summary>
+    Public Sub Fire(ByVal target As Control, ByVal onMethod As String, ByVal e As EventArgs)
+        Ui(Sub() target.GetType().GetMethod(onMethod, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(target, {e}))
+    End Sub
+
+    Public Function Mouse(ByVal button As MouseButtons, Optional ByVal x As Integer = 1, Optional ByVal y As Integer = 1) As MouseEventArgs
+        Return New MouseEventArgs(button, 1, x, y, 0)
+    End Function
+
+    ''' <summary>Opens dir through the drive and folder lists, as the program's own calls do, in view 0 to 2.</summary>
+    Public Sub OpenFolder(ByVal dir As String, Optional ByVal view As Integer = 0)
+        Ui(Sub()
+               Main.ComboBox1.SelectedIndex = view
+               Main.DriveListBox1.Drive = dir
+               Main.DirListBox1.Path = dir
+           End Sub)
+        WaitFor(Function() Main.ListBox2.Items.Count = Directory.GetFiles(dir).Length AndAlso Not BackCollectFilePath.IsBusy)
+        Pump(300)
+    End Sub
+
+    ''' <summary>Form1's default instance, which is kept per thread: always the UI thread's.</summary>
     Public ReadOnly Property Main As Form1
         Get
-            Return Y20230217vb_picture_viewer.My.MyProject.Forms.Form1
+            Return Ui(Function() Y20230217vb_picture_viewer.My.MyProject.Forms.Form1)
         End Get
     End Property
 
-    Private started As Boolean
-
-    ''' <summary>Starts the viewer once, on a fresh program folder, unless a test already did.</summary>
-    Public Sub Start()
-        If started AndAlso Ui(Function() Main.Visible) Then Return
-        If Not started Then
+    ''' <summary>
+    ''' Starts the viewer unless it runs. fresh closes it first and starts it as on a new machine:
+    ''' no settings.config, no TreeView.xml and the settings a new process has.
+    ''' </summary>
+    Public Sub Start(Optional ByVal fresh As Boolean = False)
+        If Ui(Function() Application.OpenForms.OfType(Of Form1).Any()) Then
+            If Not fresh Then Return
+            Quit()
+        End If
+        If fresh Then
             File.Delete(Path.Combine(StartDir, "settings.config"))
             File.Delete(Path.Combine(StartDir, "TreeView.xml"))
+            Ui(Sub() appSettings = New Settings)
         End If
-        started = True
         Messages.Clear()
         Messages.AddRange(AnswerAll(Sub() Main.Show()))
-        WaitFor(Function() Main.ListBox2 IsNot Nothing AndAlso Not BackCollectFilePath.IsBusy)
+        WaitFor(Function() Not BackCollectFilePath.IsBusy)
+        Pump(300)
     End Sub
+
+    ''' <summary>Closes the viewer as 終了 does, answering its questions with OK.</summary>
+    Public Function Quit() As List(Of String)
+        Return AnswerAll(Sub() Main.終了XToolStripMenuItem.PerformClick())
+    End Function
 
     ''' <summary>A new folder under the temp folder holding the given pictures, count of each.</summary>
     Public Function MakeFolder(ByVal ParamArray names As String()) As String
