@@ -57,7 +57,7 @@ Public Class FolderTests
         Dim dir As String = MakeFolder("a.png", "b.png", "c.png")
         Ui(Sub() appSettings.strCurrentDirectoryPathButton1Click = dir)
         Ui(Sub() Main.Button1.PerformClick())
-        Assert.True(WaitFor(Function() Main.ListBox2.Items.Count = 3))
+        Assert.True(WaitFor(Function() Main.ListBox2.Items.Count = 3 AndAlso Main.ListBox2.Items(0).ToString().StartsWith(dir)))
         Assert.Equal(dir, Ui(Function() Main.DirListBox1.Path))
     End Sub
 End Class

@@ -12,6 +12,7 @@ Imports System.Reflection
 ''' </summary>
 Friend Module Viewer
     Private ctl As Control
+    Private uiContext As SynchronizationContext
     Public ReadOnly StartDir As String = Application.StartupPath
     Public ReadOnly Messages As New List(Of String)
 
@@ -21,6 +22,7 @@ Friend Module Viewer
         Dim t As New Thread(Sub()
                                 ctl = New Control()
                                 ctl.CreateControl()
+                                uiContext = New WindowsFormsSynchronizationContext()
                                 ready.Set()
                                 Application.Run()
                             End Sub)
@@ -30,20 +32,36 @@ Friend Module Viewer
         ready.WaitOne()
     End Sub
 
+    ''' <summary>
+    ''' Mono runs an invoked call in the caller's context, so the call is put back into the UI
+    ''' thread's: the program's workers post their completion there.
+    ''' </summary>
+    Private Function OnUi(Of T)(ByVal f As Func(Of T)) As Func(Of T)
+        Return Function()
+                   SynchronizationContext.SetSynchronizationContext(uiContext)
+                   Return f()
+               End Function
+    End Function
+
     Public Function Ui(Of T)(ByVal f As Func(Of T)) As T
         EnsureThread()
-        Return CType(ctl.Invoke(f), T)
+        Return CType(ctl.Invoke(OnUi(f)), T)
     End Function
 
     Public Sub Ui(ByVal a As Action)
-        EnsureThread()
-        ctl.Invoke(a)
+        Ui(Function()
+               a()
+               Return True
+           End Function)
     End Sub
 
     ''' <summary>Runs a on the UI thread without waiting, for calls that open a modal window.</summary>
     Public Sub Later(ByVal a As Action)
         EnsureThread()
-        ctl.BeginInvoke(a)
+        ctl.BeginInvoke(OnUi(Function()
+                                 a()
+                                 Return True
+                             End Function))
     End Sub
 
     Public Function WaitFor(ByVal cond As Func(Of Boolean), Optional ByVal ms As Integer = 20000) As Boolean
@@ -59,6 +77,14 @@ Friend Module Viewer
     Public Sub Pump(Optional ByVal ms As Integer = 500)
         Thread.Sleep(ms)
         Ui(Sub() Application.DoEvents())
+    End Sub
+
+    ''' <summary>Waits until no listing is queued or collecting: the program drops a request that comes while one collects.</summary>
+    Public Sub Idle()
+        Dim sw As Stopwatch = Stopwatch.StartNew()
+        Do
+            Pump(200)
+        Loop Until sw.ElapsedMilliseconds > 20000 OrElse Ui(Function() queClassDrawThumbnail.Count = 0 AndAlso Not BackCollectFilePath.IsBusy)
     End Sub
 
     Public Function ModalForm() As Form
@@ -113,13 +139,14 @@ Friend Module Viewer
 
     ''' <summary>Opens dir through the drive and folder lists, as the program's own calls do, in view 0 to 2.</summary>
     Public Sub OpenFolder(ByVal dir As String, Optional ByVal view As Integer = 0)
-        Ui(Sub()
-               Main.ComboBox1.SelectedIndex = view
-               Main.DriveListBox1.Drive = dir
-               Main.DirListBox1.Path = dir
-           End Sub)
-        WaitFor(Function() Main.ListBox2.Items.Count = Directory.GetFiles(dir).Length AndAlso Not BackCollectFilePath.IsBusy)
-        Pump(300)
+        Ui(Sub() Main.ComboBox1.SelectedIndex = view)
+        Idle()
+        Ui(Sub() Main.DriveListBox1.Drive = dir)
+        Idle()
+        Ui(Sub() Main.DirListBox1.Path = dir)
+        Dim n As Integer = Directory.GetFiles(dir).Length
+        WaitFor(Function() Main.ListBox2.Items.Count = n AndAlso (n = 0 OrElse Main.ListBox2.Items(0).ToString().StartsWith(dir)))
+        Idle()
     End Sub
 
     ''' <summary>Form1's default instance, which is kept per thread: always the UI thread's.</summary>
@@ -145,8 +172,7 @@ Friend Module Viewer
         End If
         Messages.Clear()
         Messages.AddRange(AnswerAll(Sub() Main.Show()))
-        WaitFor(Function() Not BackCollectFilePath.IsBusy)
-        Pump(300)
+        Idle()
     End Sub
 
     ''' <summary>Closes the viewer as 終了 does, answering its questions with OK.</summary>

@@ -1,0 +1,140 @@
+Public Class PictureTests
+    ''' <summary>Opens a folder of three pictures in the detail view, with the inner pane off.</summary>
+    Private Function ThreePictures() As String()
+        Start()
+        Ui(Sub() Main.CheckBox2.Checked = False)
+        Dim dir As String = MakeFolder("p0.png", "p1.png", "p2.png")
+        Ui(Sub() Main.ComboBox2.SelectedIndex = 3)
+        OpenFolder(dir)
+        Return Ui(Function() Main.ListBox2.Items.Cast(Of Object).Select(Function(i) i.ToString()).ToArray())
+    End Function
+
+    Private Sub DoubleClickRow(ByVal index As Integer)
+        Ui(Sub() Main.ListView3.Items(index).Selected = True)
+        Fire(Main.ListView3, "OnMouseDoubleClick", Mouse(MouseButtons.Left))
+    End Sub
+
+    Private Sub Key(ByVal target As Control, ByVal k As Keys)
+        Fire(target, "OnKeyDown", New KeyEventArgs(k))
+    End Sub
+
+    <Fact>
+    Public Sub ListDoubleClickShowsThePictureInForm2AndArrowKeysPageToTheEnds()
+        Dim files As String() = ThreePictures()
+        DoubleClickRow(0)
+        Assert.Equal(files(0), Ui(Function() f2.Text))
+        Assert.True(Ui(Function() f2.Visible))
+        For i As Integer = 1 To 3
+            Key(f2, Keys.Right)
+        Next
+        Assert.Equal(files(2), Ui(Function() f2.Text))
+        Assert.Equal(2, Ui(Function() Main.ListBox2.SelectedIndex))
+        For i As Integer = 1 To 3
+            Key(f2, Keys.Left)
+        Next
+        Assert.Equal(files(0), Ui(Function() f2.Text))
+        Assert.Equal(0, Ui(Function() Main.ListBox2.SelectedIndex))
+    End Sub
+
+    <Fact>
+    Public Sub AnUndecodableFileShowsTheErrorPictureAndItsMessage()
+        Start()
+        Ui(Sub() Main.CheckBox2.Checked = False)
+        Dim dir As String = MakeFolder()
+        File.WriteAllText(Path.Combine(dir, "bad.png"), "not a picture")
+        OpenFolder(dir)
+        Dim msgs As List(Of String) = AnswerAll(Sub() DoubleClickRow(0))
+        Assert.Equal({"ファイルを開けません"}, msgs)
+        Assert.Equal(imgError.Size, Ui(Function() f2.PictureBox1.Image.Size))
+    End Sub
+
+    <Fact>
+    Public Sub Form2ZoomsWithinItsLimitsRotatesAndGoesFullScreen()
+        ThreePictures()
+        Ui(Sub() appSettings.flagForm3CheckBox5 = False)
+        DoubleClickRow(2)
+        Dim w0 As Integer = Ui(Function() f2.PictureBox1.Width)
+        Key(f2, Keys.Up)
+        Assert.Equal(CInt(w0 * appSettings.zoomAmount), Ui(Function() f2.PictureBox1.Width), 2)
+        For i As Integer = 1 To 60
+            Key(f2, Keys.Down)
+        Next
+        Dim least As Size = Ui(Function() f2.PictureBox1.Size)
+        Key(f2, Keys.Down)
+        Assert.Equal(least, Ui(Function() f2.PictureBox1.Size))
+        Assert.True(least.Width < w0 AndAlso least.Height >= intMinPictureBoxHeight)
+
+        Dim before As Size = Ui(Function() f2.PictureBox1.Image.Size)
+        Key(f2, Keys.R)
+        Assert.Equal(New Size(before.Height, before.Width), Ui(Function() f2.PictureBox1.Image.Size))
+
+        ' Leaving full screen needs a window manager to report the maximized state; Xvfb has none.
+        Key(f2, Keys.Space)
+        Assert.Equal(FormBorderStyle.None, Ui(Function() f2.FormBorderStyle))
+    End Sub
+
+    <Fact>
+    Public Sub ResizingForm2WithFitOnRefitsThePicture()
+        ThreePictures()
+        Ui(Sub() appSettings.flagForm3CheckBox5 = True)
+        DoubleClickRow(0)
+        Ui(Sub() f2.Size = New Size(500, 400))
+        Pump()
+        Assert.Equal(Ui(Function() f2.ClientSize), Ui(Function() f2.PictureBox1.Size))
+    End Sub
+
+    <Fact>
+    Public Sub InnerPaneShowsThePictureAndClicksPage()
+        Dim files As String() = ThreePictures()
+        Ui(Sub() Main.CheckBox2.Checked = True)
+        Assert.False(Ui(Function() flagForm2Open))
+        DoubleClickRow(1)
+        Assert.Equal(files(1), Ui(Function() Main.Label1.Text))
+        Assert.True(Ui(Function() Main.PictureBox1.Visible))
+        Fire(Main.PictureBox1, "OnMouseUp", Mouse(MouseButtons.Right))
+        Assert.Equal(files(2), Ui(Function() Main.Label1.Text))
+        Fire(Main.PictureBox1, "OnMouseUp", Mouse(MouseButtons.Left))
+        Fire(Main.PictureBox1, "OnMouseUp", Mouse(MouseButtons.Left))
+        Assert.Equal(files(0), Ui(Function() Main.Label1.Text))
+    End Sub
+
+    <Fact>
+    Public Sub LongLeftPressBesideTheInnerPictureStepsBack()
+        ThreePictures()
+        Ui(Sub() Main.CheckBox2.Checked = True)
+        DoubleClickRow(2)
+        Ui(Sub() Cursor.Position = New Point(0, 0))
+        Fire(Main.PictureBox1, "OnMouseDown", Mouse(MouseButtons.Left))
+        Dim stepped As Boolean = WaitFor(Function() Main.ListBox2.SelectedIndex = 0, 5000)
+        Fire(Main.PictureBox1, "OnMouseUp", Mouse(MouseButtons.Left))
+        Assert.True(stepped)
+        Assert.True(Ui(Function() Main.Button3.Enabled))
+    End Sub
+
+    <Fact>
+    Public Sub APictureDroppedOnEitherWindowIsShown()
+        Dim files As String() = ThreePictures()
+        Dim drop As Func(Of String, DragEventArgs) = Function(f) New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {f}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
+        Fire(Main, "OnDragDrop", drop(files(1)))
+        Assert.Equal(files(1), Ui(Function() f2.Text))
+        Fire(f2, "OnDragDrop", drop(files(2)))
+        Assert.Equal(files(2), Ui(Function() f2.Text))
+    End Sub
+
+    <Fact>
+    Public Sub SlideShowStepsLoopsWhenSetAndStops()
+        Dim files As String() = ThreePictures()
+        Ui(Sub()
+               appSettings.intForm1Timer2Interval = 200
+               appSettings.flagForm3CheckBox2 = True
+               Main.ListBox2.SelectedIndex = 0
+           End Sub)
+        Ui(Sub() Main.Button3.PerformClick())
+        Assert.True(WaitFor(Function() Main.ListBox2.SelectedIndex = 2, 5000))
+        Assert.True(WaitFor(Function() Main.ListBox2.SelectedIndex = 0, 5000))
+        Assert.False(Ui(Function() Main.Button3.Enabled))
+        Ui(Sub() Main.Button4.PerformClick())
+        Assert.False(Ui(Function() Main.Timer2.Enabled))
+        Assert.True(Ui(Function() Main.Button3.Enabled AndAlso Main.ComboBox1.Enabled))
+    End Sub
+End Class
