@@ -390,7 +390,7 @@ Partial Public Class Form1
         Dim strndBookMarkListOld As String = ndBookMarkList.Name.ToString()
 
         Dim myTreeView As New TreeView()
-        myTreeView.TopNode = CType(TreeView1.TopNode.Clone, TreeNode)
+        myTreeView.Nodes.Add(CType(TreeView1.TopNode.Clone, TreeNode))
         Dim flagResult As Boolean = FuncLoadTreeViewFromXML()
 
         If flagResult = False Then
@@ -428,6 +428,8 @@ Partial Public Class Form1
                 Dim parentNd As New TreeNode()
                 TreeView1.Nodes.Add(parentNd)
                 parentNd.ImageIndex = 0 '他（フォルダアイコン表示なし）
+                parentNd.Text = "お気に入り"
+                parentNd.Name = "rootBookMark"
                 'パス指定のためにフォルダノードを追加する
                 Dim ndFolder As New TreeNode
                 ' This Name is the lookup key. The root's Tag and the node's ToolTipText repeat
@@ -477,7 +479,7 @@ Partial Public Class Form1
         Dim strndBookMarkListOld As String = ndBookMarkList.Name.ToString()
 
         Dim myTreeView As New TreeView()
-        myTreeView.TopNode = CType(TreeView1.TopNode.Clone, TreeNode)
+        myTreeView.Nodes.Add(CType(TreeView1.TopNode.Clone, TreeNode))
         ' TreeView1 is cleared and filled in place, so after a failed load the tree is empty until
         ' the backup clone is put back.
         TreeView1.Nodes.Clear()

@@ -93,7 +93,7 @@ Friend Module Viewer
 
     ''' <summary>
     ''' Waits for a modal window, closes it with result and returns its message (a message box's
-    ''' text, else the window's title).
+    ''' text, else the window's title). OK answers a Yes/No box with Yes.
     ''' </summary>
     Public Function Answer(Optional ByVal result As DialogResult = DialogResult.OK) As String
         Dim f As Form = Nothing
@@ -102,6 +102,8 @@ Friend Module Viewer
         Return Ui(Function()
                       Dim fi As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                       Dim text As String = If(fi Is Nothing, f.Text, CStr(fi.GetValue(f)))
+                      Dim buttons As FieldInfo = f.GetType().GetField("msgbox_buttons", BindingFlags.NonPublic Or BindingFlags.Instance)
+                      If result = DialogResult.OK AndAlso buttons IsNot Nothing AndAlso CType(buttons.GetValue(f), MessageBoxButtons) = MessageBoxButtons.YesNo Then result = DialogResult.Yes
                       f.DialogResult = result
                       Return text
                   End Function)
@@ -110,9 +112,12 @@ Friend Module Viewer
     ''' <summary>Runs a, which opens one or more message boxes, and answers each with OK.</summary>
     Public Function AnswerAll(ByVal a As Action, Optional ByVal result As DialogResult = DialogResult.OK) As List(Of String)
         Dim done As Boolean = False
+        Dim failure As Exception = Nothing
         Later(Sub()
                   Try
                       a()
+                  Catch ex As Exception
+                      failure = ex
                   Finally
                       done = True
                   End Try
@@ -125,6 +130,7 @@ Friend Module Viewer
                 Exit Do
             End If
         Loop
+        If failure IsNot Nothing Then Throw New Exception(String.Join("|", texts), failure)
         Return texts
     End Function
 

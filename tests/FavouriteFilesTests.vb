@@ -1,0 +1,72 @@
+Public Class FavouriteFilesTests
+    Private ReadOnly xml As String = Path.Combine(StartDir, "TreeView.xml")
+
+    ''' <summary>Every node as text|name|image|tooltip, nested by indentation.</summary>
+    Private Function Dump() As String
+        Dim sb As New Text.StringBuilder
+        Dim walk As Action(Of TreeNode, String) = Nothing
+        walk = Sub(nd, ind)
+                   sb.AppendLine(ind & nd.Text & "|" & nd.Name & "|" & nd.ImageIndex & "|" & nd.ToolTipText)
+                   For Each c As TreeNode In nd.Nodes
+                       walk(c, ind & " ")
+                   Next
+               End Sub
+        Ui(Sub() walk(Main.TreeView1.Nodes(0), ""))
+        Return sb.ToString()
+    End Function
+
+    ''' <summary>A new list holding a picture, a folder and a sub-list with a picture, all with Japanese names.</summary>
+    Private Sub JapaneseTree()
+        Start()
+        ' The program takes TopNode, the first node shown, for the root: the tree is scrolled to it.
+        Ui(Sub() Main.TreeView1.TopNode = Main.TreeView1.Nodes(0))
+        AnswerAll(Sub() Main.お気に入りリストを新規作成するToolStripMenuItem.PerformClick(), DialogResult.Yes)
+        Ui(Sub()
+               Dim list As TreeNode = ndBookMarkList
+               Dim add As Func(Of TreeNode, String, Integer, String, TreeNode) = Function(parent, text, image, tip)
+                                                                                      Dim nd As TreeNode = parent.Nodes.Add(text)
+                                                                                      nd.ImageIndex = image : nd.SelectedImageIndex = image : nd.ToolTipText = tip
+                                                                                      Return nd
+                                                                                  End Function
+               add(list, "画像.png", 1, "/写真/画像.png")
+               add(list, "フォルダ", 2, "/写真/フォルダ")
+               Dim sublist As TreeNode = add(list, "サブ", 3, "42")
+               sublist.Name = "42"
+               add(sublist, "絵.jpg", 1, "/写真/絵.jpg")
+           End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SavedFavouritesLoadBackTheSameAndOverwriteWritesTheLoadedFile()
+        JapaneseTree()
+        Ui(Sub() Main.お気に入りリストを保存するToolStripMenuItem.PerformClick())
+        Dim saved As String = Dump()
+        Assert.Equal({&HFF, &HFE}, File.ReadAllBytes(xml).Take(2).Select(Function(b) CInt(b)).ToArray())
+
+        Ui(Sub() ndBookMarkList.Nodes.Clear())
+        Ui(Sub() Main.お気に入りリストを読み込むToolStripMenuItem.PerformClick())
+        Assert.Equal(saved, Dump())
+        Assert.Equal("お気に入り(TreeView.xml)", Ui(Function() Main.TreeView1.Nodes(0).Text))
+        Assert.Equal(Ui(Function() Main.TreeView1.Nodes(0).Tag), Ui(Function() ndBookMarkList.Name))
+        Assert.Equal(3, Ui(Function() Main.TreeView1.Nodes(0).Nodes(0).Nodes(2).SelectedImageIndex))
+
+        Ui(Sub() ndBookMarkList.Nodes.Add("追加").ToolTipText = "/追加")
+        Ui(Sub() Main.お気に入りリストを上書き保存するToolStripMenuItem.PerformClick())
+        Assert.Contains("追加", File.ReadAllText(xml))
+    End Sub
+
+    <Fact>
+    Public Sub ADamagedFileIsRefusedAndTheTreeIsKept()
+        JapaneseTree()
+        Dim before As String = Dump()
+        File.WriteAllText(xml, "<TreeView><node text=""お気に入り""")
+        Try
+            Dim msgs As List(Of String) = AnswerAll(Sub() Main.お気に入りリストを読み込むToolStripMenuItem.PerformClick())
+            Assert.Single(msgs)
+            Assert.Contains("失敗しました", msgs(0))
+            Assert.Equal(before, Dump())
+        Finally
+            File.Delete(xml)
+        End Try
+    End Sub
+End Class

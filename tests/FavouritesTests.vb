@@ -1,0 +1,143 @@
+Public Class FavouritesTests
+    ''' <summary>Starts the viewer with a new favourites list (新規作成) and a listed folder of three pictures.</summary>
+    Private Function NewListAndPictures() As String()
+        Start()
+        Ui(Sub() Main.CheckBox2.Checked = False)
+        ' The program takes TopNode, the first node shown, for the root: the tree is scrolled to it.
+        Ui(Sub() Main.TreeView1.TopNode = Main.TreeView1.Nodes(0))
+        AnswerAll(Sub() Main.お気に入りリストを新規作成するToolStripMenuItem.PerformClick(), DialogResult.Yes)
+        Dim dir As String = MakeFolder("p0.png", "p1.png", "p2.png")
+        Directory.CreateDirectory(Path.Combine(dir, "sub"))
+        Ui(Sub() Main.ComboBox2.SelectedIndex = 3)
+        OpenFolder(dir)
+        Return Ui(Function() Main.ListBox2.Items.Cast(Of Object).Select(Function(i) i.ToString()).ToArray())
+    End Function
+
+    Private Function Target() As TreeNode
+        Return Ui(Function() ndBookMarkList)
+    End Function
+
+    Private Function Paths(ByVal nd As TreeNode) As String()
+        Return Ui(Function() nd.Nodes.Cast(Of TreeNode).Select(Function(n) n.ToolTipText).ToArray())
+    End Function
+
+    Private Sub Menu(ByVal nd As TreeNode, ByVal item As String)
+        Ui(Sub()
+               Main.TreeView1.SelectedNode = nd
+               nd.ContextMenuStrip.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = item).PerformClick()
+           End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PicturesFoldersAndListItemsAreAddedToTheTargetList()
+        Dim files As String() = NewListAndPictures()
+        Fire(Main.ListView3, "OnMouseDoubleClick", Mouse(MouseButtons.Left))
+        Ui(Sub() Main.ListView3.Items(1).Selected = True)
+        Fire(Main.ListView3, "OnMouseDoubleClick", Mouse(MouseButtons.Left))
+        ' B is taken only 400 ms after the window's previous key.
+        Fire(f2, "OnKeyDown", New KeyEventArgs(Keys.A))
+        Threading.Thread.Sleep(500)
+        Fire(f2, "OnKeyDown", New KeyEventArgs(Keys.B))
+        Ui(Sub() Main.ListView3.Items(2).Selected = True)
+        Ui(Sub() ctMenuStrip_f1_tw3.Items(0).PerformClick())
+        Ui(Sub() Main.DirListBox1.SelectedIndex += 1)
+        Ui(Sub() ctMenuStrip_f1_DirListBox.Items(0).PerformClick())
+
+        Dim dir As String = Path.GetDirectoryName(files(0))
+        Assert.Equal({files(1), files(2), Path.Combine(dir, "sub")}, Paths(Target()))
+        Assert.Equal({"p1.png", "p2.png", "sub"}, Ui(Function() Target().Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()))
+        Assert.Equal({1, 1, 2}, Ui(Function() Target().Nodes.Cast(Of TreeNode).Select(Function(n) n.ImageIndex).ToArray()))
+    End Sub
+
+    <Fact>
+    Public Sub OpeningAPictureAFolderAndAListFromTheTree()
+        Dim files As String() = NewListAndPictures()
+        Dim dir As String = Path.GetDirectoryName(files(0))
+        Dim subDir As String = Path.Combine(dir, "sub")
+        File.Copy(files(0), Path.Combine(subDir, "s.png"))
+        Dim list As TreeNode = Target()
+        Dim pic As TreeNode = Nothing, folder As TreeNode = Nothing, inner As TreeNode = Nothing
+        Ui(Sub()
+               pic = list.Nodes.Add(files(2)) : pic.ToolTipText = files(2) : pic.ImageIndex = 1
+               pic.ContextMenuStrip = ctMenuStrip_f1_1
+               folder = list.Nodes.Add("sub") : folder.ToolTipText = subDir : folder.ImageIndex = 2
+               inner = list.Nodes.Add("inner") : inner.ImageIndex = 3
+               Dim p As TreeNode = inner.Nodes.Add("p0") : p.ToolTipText = files(0) : p.ImageIndex = 1
+           End Sub)
+        Dim open As Action(Of TreeNode) = Sub(nd) Fire(Main.TreeView1, "OnNodeMouseDoubleClick", New TreeNodeMouseClickEventArgs(nd, MouseButtons.Left, 2, 0, 0))
+
+        open(folder)
+        Assert.True(WaitFor(Function() Main.ListBox2.Items.Count = 1 AndAlso Main.ListBox2.Items(0).ToString().StartsWith(subDir)))
+        Idle()
+        open(list)
+        Assert.True(WaitFor(Function() Main.ListBox2.Items.Count = 3))
+        Assert.Equal({files(2), Path.Combine(subDir, "s.png"), files(0)}.OrderBy(Function(f) f), Ui(Function() Main.ListBox2.Items.Cast(Of Object).Select(Function(i) i.ToString()).OrderBy(Function(f) f).ToArray()))
+        Idle()
+
+        ' 開く on a picture after the picture window was closed opens a new one.
+        open(pic)
+        Assert.Equal(files(2), Ui(Function() f2.Text))
+        Ui(Sub() f2.Close())
+        Assert.Null(Ui(Function() f2))
+        Menu(pic, "開く")
+        Assert.Equal(files(2), Ui(Function() f2.Text))
+        Assert.True(Ui(Function() f2.Visible))
+    End Sub
+
+    <Fact>
+    Public Sub EditingMovesCopiesCutsPastesAndDeletesNodes()
+        NewListAndPictures()
+        Dim list As TreeNode = Target()
+        Dim n As TreeNode() = Ui(Function() Enumerable.Range(0, 3).Select(Function(i)
+                                                                                Dim nd As TreeNode = list.Nodes.Add("n" & i)
+                                                                                nd.ImageIndex = 1 : nd.ToolTipText = "/n" & i : nd.ContextMenuStrip = ctMenuStrip_f1_1
+                                                                                Return nd
+                                                                            End Function).ToArray())
+        Dim texts As Func(Of TreeNode, String) = Function(nd) Ui(Function() String.Join(",", nd.Nodes.Cast(Of TreeNode).Select(Function(x) x.Text)))
+        Menu(n(2), "上に移動する")
+        Assert.Equal("n0,n2,n1", texts(list))
+        Menu(n(0), "一番下に移動する")
+        Assert.Equal("n2,n1,n0", texts(list))
+        Menu(n(0), "一番上に移動する")
+        Menu(n(0), "下に移動する")
+        Assert.Equal("n2,n0,n1", texts(list))
+
+        Menu(n(2), "コピー")
+        Menu(n(1), "貼り付け")
+        Assert.Equal("n2,n0,n1,n2", texts(list))
+        Ui(Sub() Main.TreeView1.Nodes(0).ContextMenuStrip.Items(5).PerformClick())
+        Dim list2 As TreeNode = Ui(Function() Main.TreeView1.Nodes(0).Nodes(1))
+        Assert.Equal("リスト２", Ui(Function() list2.Text))
+        Menu(n(0), "切り取り")
+        Menu(list2, "貼り付け")
+        Assert.Equal("n2,n1,n2", texts(list))
+        Assert.Equal("n0", texts(list2))
+        Menu(n(1), "削除")
+        Assert.Equal("n2,n2", texts(list))
+        Menu(list2, "お気に入りボタンの保存先に指定する")
+        Assert.Same(list2, Target())
+        Assert.Equal(Ui(Function() list2.Name), Ui(Function() Main.TreeView1.Nodes(0).Tag))
+    End Sub
+
+    <Fact>
+    Public Sub ListNamesFollowTheRenameRules()
+        NewListAndPictures()
+        Dim list As TreeNode = Target()
+        Dim msgs As New List(Of String)
+        Dim rename As Func(Of String, Boolean) = Function(label)
+                                                     Menu(list, "名前を変更する")
+                                                     Dim e As New NodeLabelEditEventArgs(list, label)
+                                                     msgs = AnswerAll(Sub() Main.TreeView1.GetType().GetMethod("OnAfterLabelEdit", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main.TreeView1, {e}))
+                                                     Return e.CancelEdit
+                                                 End Function
+        Ui(Sub() flagBookMarkChange = False)
+        Assert.True(rename(New String("あ"c, 31)))
+        Assert.Equal({"リスト名は31文字以上にはできません"}, msgs)
+        Assert.True(rename("a/b"))
+        Assert.Single(msgs)
+        Assert.False(Ui(Function() flagBookMarkChange))
+        Assert.False(rename(New String("あ"c, 30)))
+        Assert.Empty(msgs)
+        Assert.True(Ui(Function() flagBookMarkChange))
+    End Sub
+End Class
