@@ -320,6 +320,8 @@ Module Module1
             Form1.ListView1.Visible = True
             Form1.ListView1.Items.Clear()
             Form1.ListView1.Clear()
+            ' A list in virtual mode cannot be cleared under Mono, so it leaves that mode first.
+            Form1.ListView2.VirtualMode = False
             Form1.ListView2.Clear()
             imageList2.Images.Clear()
 
@@ -353,6 +355,7 @@ Module Module1
             Form1.ListView2.Visible = True
 
             '初期化
+            Form1.ListView2.VirtualMode = False
             Form1.ListView2.Clear()
             Form1.ListView2.VirtualMode = True
             Form1.ListView2.OwnerDraw = True

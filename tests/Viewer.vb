@@ -23,6 +23,7 @@ Friend Module Viewer
                                 ctl = New Control()
                                 ctl.CreateControl()
                                 uiContext = New WindowsFormsSynchronizationContext()
+                                AddHandler Application.ThreadException, Sub(sender, e) Console.WriteLine("UI EXCEPTION " & e.Exception.ToString())
                                 ready.Set()
                                 Application.Run()
                             End Sub)
@@ -176,6 +177,12 @@ Friend Module Viewer
             File.Delete(Path.Combine(StartDir, "TreeView.xml"))
             Ui(Sub() appSettings = New Settings)
         End If
+        ' Form1_Load adds the favourites menus' items to module fields: a new process has them empty.
+        Ui(Sub()
+               For Each m As ContextMenuStrip In {ctMenuStrip_f1_0, ctMenuStrip_f1_1, ctMenuStrip_f1_2, ctMenuStrip_f1_3, ctMenuStrip_f1_DirListBox, ctMenuStrip_f1_tw1, ctMenuStrip_f1_tw2, ctMenuStrip_f1_tw3}
+                   m.Items.Clear()
+               Next
+           End Sub)
         Messages.Clear()
         Messages.AddRange(AnswerAll(Sub() Main.Show()))
         Idle()
