@@ -88,18 +88,20 @@ Friend Module Viewer
         Loop Until sw.ElapsedMilliseconds > 20000 OrElse Ui(Function() queClassDrawThumbnail.Count = 0 AndAlso Not BackCollectFilePath.IsBusy)
     End Sub
 
-    Public Function ModalForm() As Form
-        Return Ui(Function() Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible))
+    ''' <summary>The modal window on top, unless it is one of except, those open before.</summary>
+    Public Function ModalForm(Optional ByVal except As Form() = Nothing) As Form
+        Dim f As Form = Ui(Function() Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(m) m.Modal AndAlso m.Visible))
+        Return If(except IsNot Nothing AndAlso except.Contains(f), Nothing, f)
     End Function
 
     ''' <summary>
     ''' Waits for a modal window, closes it with result and returns its message (a message box's
     ''' text, else the window's title). OK answers a Yes/No box with Yes.
     ''' </summary>
-    Public Function Answer(Optional ByVal result As DialogResult = DialogResult.OK) As String
+    Public Function Answer(Optional ByVal result As DialogResult = DialogResult.OK, Optional ByVal except As Form() = Nothing) As String
         Dim f As Form = Nothing
-        If Not WaitFor(Function() ModalForm() IsNot Nothing) Then Return Nothing
-        f = ModalForm()
+        If Not WaitFor(Function() ModalForm(except) IsNot Nothing) Then Return Nothing
+        f = ModalForm(except)
         Return Ui(Function()
                       Dim fi As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                       Dim text As String = If(fi Is Nothing, f.Text, CStr(fi.GetValue(f)))
@@ -114,6 +116,7 @@ Friend Module Viewer
     Public Function AnswerAll(ByVal a As Action, Optional ByVal result As DialogResult = DialogResult.OK) As List(Of String)
         Dim done As Boolean = False
         Dim failure As Exception = Nothing
+        Dim open As Form() = Ui(Function() Application.OpenForms.Cast(Of Form)().Where(Function(m) m.Modal).ToArray())
         Later(Sub()
                   Try
                       a()
@@ -125,8 +128,8 @@ Friend Module Viewer
               End Sub)
         Dim texts As New List(Of String)
         Do
-            If WaitFor(Function() done OrElse ModalForm() IsNot Nothing) AndAlso Not done Then
-                texts.Add(Answer(result))
+            If WaitFor(Function() done OrElse ModalForm(open) IsNot Nothing) AndAlso Not done Then
+                texts.Add(Answer(result, open))
             Else
                 Exit Do
             End If
