@@ -334,6 +334,8 @@ Partial Public Class Form1
             ' clamp also shows this message.
             If MessageBox.Show("設定ファイルの読み込みに失敗しました" & vbCrLf & "描画色の値が正しくありません" & vbCrLf & "新しく設定ファイルを作成しますか？", "確認", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
                 System.IO.File.Create(strTemp).Close()
+                ' The new file holds the defaults, not the values that failed the checks.
+                appSettings = New Settings
                 appSettings.SaveToXmlFile()
             Else
                 flagSettingsConfigNoCreate = True
