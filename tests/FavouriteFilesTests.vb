@@ -69,4 +69,17 @@ Public Class FavouriteFilesTests
             File.Delete(xml)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub SaveAsWritesTheChosenFileAndLoadFromFileReadsIt()
+        JapaneseTree()
+        Dim chosen As String = Path.Combine(MakeFolder(), "お気に入り.xml")
+        AnswerAll(Sub() Main.お気に入りリストを場所を指定して保存するToolStripMenuItem.PerformClick(), chosen:=chosen)
+        Assert.True(File.Exists(chosen))
+        Dim saved As String = Dump()
+        AnswerAll(Sub() Main.お気に入りリストを新規作成するToolStripMenuItem.PerformClick(), DialogResult.Yes)
+        Assert.NotEqual(saved, Dump())
+        AnswerAll(Sub() Main.お気に入りリストを場所を指定して読み込むToolStripMenuItem.PerformClick(), chosen:=chosen)
+        Assert.Equal(saved.Replace("(TreeView.xml)", "(お気に入り.xml)"), Dump())
+    End Sub
 End Class

@@ -60,4 +60,15 @@ Public Class FolderTests
         Assert.True(WaitFor(Function() Main.ListBox2.Items.Count = 3 AndAlso Main.ListBox2.Items(0).ToString().StartsWith(dir)))
         Assert.Equal(dir, Ui(Function() Main.DirListBox1.Path))
     End Sub
+
+    <Fact>
+    Public Sub TheFolderDialogOpensTheChosenFolder()
+        Start()
+        Dim dir As String = MakeFolder("a.png", "b.png")
+        Ui(Sub() Main.ComboBox1.SelectedIndex = 0)
+        Idle()
+        AnswerAll(Sub() Main.フォルダを開くOToolStripMenuItem.PerformClick(), chosen:=dir)
+        Assert.True(WaitFor(Function() Main.ListView3.Items.Count = 2 AndAlso Main.ListBox2.Items(0).ToString().StartsWith(dir)))
+        Assert.Equal(dir, Ui(Function() Main.DirListBox1.Path))
+    End Sub
 End Class

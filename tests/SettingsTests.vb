@@ -44,12 +44,15 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
-    Public Sub TheColourButtonFillsItsField()
+    Public Sub TheColourAndFolderButtonsFillTheirFields()
         Dim f As Form3 = OpenSettings()
         Ui(Sub() f.TextBox9.Text = "")
         Dim texts As List(Of String) = AnswerAll(Sub() f.Button2.PerformClick())
         Assert.Single(texts)
         Assert.Matches("^#[0-9A-F]{6}$", Ui(Function() f.TextBox9.Text))
+        Dim dir As String = MakeFolder()
+        AnswerAll(Sub() f.Button10.PerformClick(), chosen:=dir)
+        Assert.Equal(dir, Ui(Function() f.TextBox14.Text))
         Ui(Sub() f.Button7.PerformClick())
     End Sub
 End Class

@@ -96,13 +96,15 @@ Friend Module Viewer
 
     ''' <summary>
     ''' Waits for a modal window, closes it with result and returns its message (a message box's
-    ''' text, else the window's title). OK answers a Yes/No box with Yes.
+    ''' text, else the window's title). OK answers a Yes/No box with Yes. In a file or folder
+    ''' dialog, chosen is chosen and its OK button pressed, through the fields of Mono's dialog.
     ''' </summary>
-    Public Function Answer(Optional ByVal result As DialogResult = DialogResult.OK, Optional ByVal except As Form() = Nothing) As String
+    Public Function Answer(Optional ByVal result As DialogResult = DialogResult.OK, Optional ByVal except As Form() = Nothing, Optional ByVal chosen As String = Nothing) As String
         Dim f As Form = Nothing
         If Not WaitFor(Function() ModalForm(except) IsNot Nothing) Then Return Nothing
         f = ModalForm(except)
         Return Ui(Function()
+                      If f.GetType().Name = "DialogForm" AndAlso chosen IsNot Nothing Then Return Choose(f, chosen)
                       Dim fi As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                       Dim text As String = If(fi Is Nothing, f.Text, CStr(fi.GetValue(f)))
                       Dim buttons As FieldInfo = f.GetType().GetField("msgbox_buttons", BindingFlags.NonPublic Or BindingFlags.Instance)
@@ -112,8 +114,28 @@ Friend Module Viewer
                   End Function)
     End Function
 
-    ''' <summary>Runs a, which opens one or more message boxes, and answers each with OK.</summary>
-    Public Function AnswerAll(ByVal a As Action, Optional ByVal result As DialogResult = DialogResult.OK) As List(Of String)
+    Private Function Choose(ByVal f As Form, ByVal chosen As String) As String
+        Dim all As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+        Dim dlg As Object = f.GetType().GetField("owner", all).GetValue(f)
+        Dim field As Func(Of String, Object) = Function(n)
+                                                   Dim t As Type = dlg.GetType()
+                                                   While t.GetField(n, all) Is Nothing
+                                                       t = t.BaseType
+                                                   End While
+                                                   Return t.GetField(n, all).GetValue(dlg)
+                                               End Function
+        If TypeOf dlg Is FolderBrowserDialog Then
+            dlg.GetType().GetField("selectedPath", all).SetValue(dlg, chosen)
+            CType(field("okButton"), Button).PerformClick()
+        Else
+            CType(field("fileNameComboBox"), ComboBox).Text = chosen
+            CType(field("openSaveButton"), Button).PerformClick()
+        End If
+        Return f.Text
+    End Function
+
+    ''' <summary>Runs a, which opens one or more message boxes, and answers each with OK (and chosen, see Answer).</summary>
+    Public Function AnswerAll(ByVal a As Action, Optional ByVal result As DialogResult = DialogResult.OK, Optional ByVal chosen As String = Nothing) As List(Of String)
         Dim done As Boolean = False
         Dim failure As Exception = Nothing
         Dim open As Form() = Ui(Function() Application.OpenForms.Cast(Of Form)().Where(Function(m) m.Modal).ToArray())
@@ -129,7 +151,7 @@ Friend Module Viewer
         Dim texts As New List(Of String)
         Do
             If WaitFor(Function() done OrElse ModalForm(open) IsNot Nothing) AndAlso Not done Then
-                texts.Add(Answer(result, open))
+                texts.Add(Answer(result, open, chosen))
             Else
                 Exit Do
             End If
