@@ -140,4 +140,21 @@ Public Class FavouritesTests
         Assert.Empty(msgs)
         Assert.True(Ui(Function() flagBookMarkChange))
     End Sub
+
+    <Fact>
+    Public Sub ANodeDroppedOnAPictureIsCopiedAfterIt()
+        NewListAndPictures()
+        Dim list As TreeNode = Target()
+        Dim n As TreeNode() = Ui(Function() {list.Nodes.Add("n0"), list.Nodes.Add("n1")})
+        Ui(Sub()
+               For Each nd As TreeNode In n
+                   nd.ImageIndex = 1
+               Next
+               list.Expand()
+           End Sub)
+        Dim dropAt As Point = Ui(Function() Main.TreeView1.PointToScreen(New Point(n(1).Bounds.X + 2, n(1).Bounds.Y + 2)))
+        Fire(Main.TreeView1, "OnDragDrop", New DragEventArgs(New DataObject(n(0)), 0, dropAt.X, dropAt.Y, DragDropEffects.All, DragDropEffects.Move))
+        Assert.Equal("n0,n1,n0", Ui(Function() String.Join(",", list.Nodes.Cast(Of TreeNode).Select(Function(x) x.Text))))
+        Assert.True(Ui(Function() flagBookMarkChange))
+    End Sub
 End Class

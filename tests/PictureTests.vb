@@ -137,4 +137,40 @@ Public Class PictureTests
         Assert.False(Ui(Function() Main.Timer2.Enabled))
         Assert.True(Ui(Function() Main.Button3.Enabled AndAlso Main.ComboBox1.Enabled))
     End Sub
+
+    <Fact>
+    Public Sub TheInnerToolbarAndKeysZoomRotateAndAddTheFavourite()
+        Dim files As String() = ThreePictures()
+        Ui(Sub() Main.CheckBox2.Checked = True)
+        DoubleClickRow(2)
+        Dim w0 As Integer = Ui(Function() Main.PictureBox1.Width)
+        Fire(Main.PictureBox2, "OnMouseDown", Mouse(MouseButtons.Left, 20))
+        Assert.True(Ui(Function() Main.PictureBox1.Width) > w0)
+        Key(Main, Keys.Down)
+        Assert.Equal(w0, Ui(Function() Main.PictureBox1.Width), 2)
+        Dim before As Size = Ui(Function() Main.PictureBox1.Image.Size)
+        Fire(Main.PictureBox2, "OnMouseDown", Mouse(MouseButtons.Left, 140))
+        Assert.Equal(New Size(before.Height, before.Width), Ui(Function() Main.PictureBox1.Image.Size))
+        AnswerAll(Sub() Main.PictureBox2.GetType().GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main.PictureBox2, {Mouse(MouseButtons.Left, 180)}))
+        Assert.Equal(files(2), Ui(Function() ndBookMarkList.LastNode.ToolTipText))
+    End Sub
+
+    <Fact>
+    Public Sub ALongPressOnTheInnerPictureDragsIt()
+        ThreePictures()
+        Ui(Sub()
+               Main.CheckBox2.Checked = True
+               appSettings.flagForm3CheckBox5 = True
+           End Sub)
+        DoubleClickRow(0)
+        Dim start As Point = Ui(Function() Main.PictureBox1.PointToScreen(New Point(Main.PictureBox1.Width \ 2, Main.PictureBox1.Height \ 2)))
+        Ui(Sub() Cursor.Position = start)
+        Dim at As Point = Ui(Function() Main.PictureBox1.Location)
+        Fire(Main.PictureBox1, "OnMouseDown", Mouse(MouseButtons.Left))
+        Assert.True(WaitFor(Function() Main.PictureBox1.Cursor Is Cursors.Hand, 5000))
+        Ui(Sub() Cursor.Position = New Point(start.X + 30, start.Y + 20))
+        Fire(Main.PictureBox1, "OnMouseMove", Mouse(MouseButtons.Left))
+        Fire(Main.PictureBox1, "OnMouseUp", Mouse(MouseButtons.Left))
+        Assert.Equal(New Point(at.X + 30, at.Y + 20), Ui(Function() Main.PictureBox1.Location))
+    End Sub
 End Class
