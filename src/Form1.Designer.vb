@@ -111,6 +111,8 @@ Partial Class Form1
         Me.SplitContainer3.Orientation = System.Windows.Forms.Orientation.Horizontal
         Me.SplitContainer3.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainer3.Name = "SplitContainer3"
+        ' The resize handler has already fixed Panel2 at its empty size; it is freed so that the
+        ' splitter leaves Panel2 the 180 px the buttons need, then fixed again.
         Me.SplitContainer3.FixedPanel = System.Windows.Forms.FixedPanel.None
         Me.SplitContainer3.SplitterDistance = Me.SplitContainer3.Height - 180
         Me.SplitContainer3.FixedPanel = System.Windows.Forms.FixedPanel.Panel2

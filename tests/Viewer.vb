@@ -218,7 +218,7 @@ Friend Module Viewer
         Return AnswerAll(Sub() Main.終了XToolStripMenuItem.PerformClick())
     End Function
 
-    ''' <summary>A new folder under the temp folder holding the given pictures, count of each.</summary>
+    ''' <summary>A new folder under the temp folder holding a small PNG picture under each name.</summary>
     Public Function MakeFolder(ByVal ParamArray names As String()) As String
         Dim dir As String = Path.Combine(Path.GetTempPath(), "viewer" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Directory.CreateDirectory(dir)
