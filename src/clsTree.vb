@@ -50,6 +50,13 @@ Public Class clsTree
                 roots.Add(ReadNode(el))
             Next
             If roots.Count = 0 Then Return False
+            ' The root's Tag names the list that new favourites go to. A file saved after that
+            ' list was deleted names none, so the first list takes its place.
+            Dim root As TreeNode = roots(0)
+            Dim firstList As TreeNode = root.Nodes.Cast(Of TreeNode)().FirstOrDefault(Function(n) n.ImageIndex = 3)
+            If firstList IsNot Nothing AndAlso (root.Tag Is Nothing OrElse root.Tag.ToString() = "" OrElse root.Nodes.Find(root.Tag.ToString(), True).Length = 0) Then
+                root.Tag = firstList.Name
+            End If
             treeView.BeginUpdate()
             treeView.Nodes.Clear()
             treeView.Nodes.AddRange(roots.ToArray())

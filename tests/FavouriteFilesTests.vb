@@ -82,4 +82,22 @@ Public Class FavouriteFilesTests
         AnswerAll(Sub() Main.お気に入りリストを場所を指定して読み込むToolStripMenuItem.PerformClick(), chosen:=chosen)
         Assert.Equal(saved.Replace("(TreeView.xml)", "(お気に入り.xml)"), Dump())
     End Sub
+
+    <Fact>
+    Public Sub AFileSavedAfterItsTargetListWasDeletedLoadsWithTheFirstListAsTarget()
+        JapaneseTree()
+        Ui(Sub() Main.TreeView1.Nodes(0).ContextMenuStrip.Items(5).PerformClick())
+        Dim first As TreeNode = Ui(Function() Main.TreeView1.Nodes(0).Nodes(0))
+        Dim second As TreeNode = Ui(Function() Main.TreeView1.Nodes(0).Nodes(1))
+        Ui(Sub()
+               Main.TreeView1.SelectedNode = second
+               ctMenuStrip_f1_3.Items(8).PerformClick()
+               Main.TreeView1.SelectedNode = second
+               ctMenuStrip_f1_3.Items(7).PerformClick()
+               Main.お気に入りリストを保存するToolStripMenuItem.PerformClick()
+           End Sub)
+        Assert.Empty(AnswerAll(Sub() Main.お気に入りリストを読み込むToolStripMenuItem.PerformClick()))
+        Assert.Equal(Ui(Function() first.Name), Ui(Function() ndBookMarkList.Name))
+        Assert.Equal(Ui(Function() first.Name), Ui(Function() Main.TreeView1.Nodes(0).Tag))
+    End Sub
 End Class
