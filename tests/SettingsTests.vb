@@ -16,6 +16,7 @@ Public Class SettingsTests
         Ui(Sub()
                f.TextBox1.Text = "300"
                f.TextBox8.Text = "1500"
+               f.TextBox7.Text = "90"
                f.CheckBox2.Checked = True
            End Sub)
         AnswerAll(Sub() f.Button1.PerformClick())
@@ -23,6 +24,7 @@ Public Class SettingsTests
         Assert.Equal(300, Ui(Function() appSettings.intTimer2and3Interval))
         Assert.Equal(1500, Ui(Function() appSettings.intForm1Timer2Interval))
         Assert.True(Ui(Function() appSettings.flagForm3CheckBox2))
+        Assert.Equal(90, Ui(Function() appSettings.intThumbnailWidth))
         Assert.Equal(300, Ui(Function() Main.Timer4.Interval))
     End Sub
 
