@@ -56,6 +56,11 @@ Public Class PictureTests
         Dim w0 As Integer = Ui(Function() f2.PictureBox1.Width)
         Key(f2, Keys.Up)
         Assert.Equal(CInt(w0 * appSettings.zoomAmount), Ui(Function() f2.PictureBox1.Width), 2)
+        Dim centre As Point = Ui(Function() New Point(f2.PictureBox1.Width \ 2, f2.PictureBox1.Height \ 2))
+        For i As Integer = 1 To 2
+            Fire(f2.PictureBox1, "OnMouseWheel", New MouseEventArgs(MouseButtons.None, 0, centre.X, centre.Y, 120))
+        Next
+        Assert.True(Ui(Function() f2.PictureBox1.Width) > CInt(w0 * appSettings.zoomAmount) + 2)
         For i As Integer = 1 To 60
             Key(f2, Keys.Down)
         Next

@@ -23,6 +23,11 @@ Friend Module Viewer
                                 ctl = New Control()
                                 ctl.CreateControl()
                                 uiContext = New WindowsFormsSynchronizationContext()
+                                SynchronizationContext.SetSynchronizationContext(uiContext)
+                                ' Mono's context posts through one control made by whichever thread
+                                ' first made a control: a test's JIT may have run the program's module
+                                ' initializers (New Form2) on its own thread. Posts come here instead.
+                                GetType(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, ctl)
                                 AddHandler Application.ThreadException, Sub(sender, e) Console.WriteLine("UI EXCEPTION " & e.Exception.ToString())
                                 ready.Set()
                                 Application.Run()
