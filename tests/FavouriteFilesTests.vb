@@ -100,4 +100,18 @@ Public Class FavouriteFilesTests
         Assert.Equal(Ui(Function() first.Name), Ui(Function() ndBookMarkList.Name))
         Assert.Equal(Ui(Function() first.Name), Ui(Function() Main.TreeView1.Nodes(0).Tag))
     End Sub
+
+    <Fact>
+    Public Sub ADamagedFileAtStartIsReplacedByANewListThatSavesAndLoads()
+        Start()
+        Quit()
+        File.WriteAllText(xml, "damaged")
+        Start()
+        Assert.Contains(Messages, Function(m) m.Contains("新しくお気に入りリストを作成しますか"))
+        Assert.Equal("お気に入り(TreeView.xml)", Ui(Function() Main.TreeView1.Nodes(0).Text))
+        Ui(Sub() Main.お気に入りリストを保存するToolStripMenuItem.PerformClick())
+        Quit()
+        Start()
+        Assert.DoesNotContain(Messages, Function(m) m.Contains("失敗しました"))
+    End Sub
 End Class
