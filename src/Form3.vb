@@ -310,8 +310,7 @@ Public Class Form3
             ' This runs only after appSettings has taken the new sizes and colours, so it has to
             ' stay below those assignments. The list is emptied first, then spacing is set, then
             ' the current folder is loaded again.
-            Form1.ListView2.VirtualMode = False
-            Form1.ListView2.Clear()
+            FuncClearListView2()
 
             Call FuncSetThumbnailSpacing()
 

@@ -320,9 +320,7 @@ Module Module1
             Form1.ListView1.Visible = True
             Form1.ListView1.Items.Clear()
             Form1.ListView1.Clear()
-            ' A list in virtual mode cannot be cleared under Mono, so it leaves that mode first.
-            Form1.ListView2.VirtualMode = False
-            Form1.ListView2.Clear()
+            FuncClearListView2()
             imageList2.Images.Clear()
 
             imagelist1c.ImageSize = New System.Drawing.Size(appSettings.intThumbnailWidth, appSettings.intThumbnailHeight)
@@ -355,8 +353,7 @@ Module Module1
             Form1.ListView2.Visible = True
 
             '初期化
-            Form1.ListView2.VirtualMode = False
-            Form1.ListView2.Clear()
+            FuncClearListView2()
             Form1.ListView2.VirtualMode = True
             Form1.ListView2.OwnerDraw = True
 
@@ -604,6 +601,8 @@ Module Module1
 
     Public Function FuncClearListView2() As Boolean
 
+        ' A list in virtual mode cannot be cleared under Mono, so it leaves that mode first.
+        Form1.ListView2.VirtualMode = False
         Form1.ListView2.Clear()
         Return True
 
