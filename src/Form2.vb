@@ -166,9 +166,12 @@ CleanUp:
 	Public Function ShowPicture(ByVal str As String) As Boolean
 		'イメージファイルをPictureBox1にロード
 		Try
-			' Image.FromFile throws OutOfMemoryException for a file it cannot decode. The file
-			' stays locked while the image is in use.
-			PictureBox1.Image = Image.FromFile(str)
+			' Image.FromFile throws OutOfMemoryException for a file it cannot decode. A 32-bit copy
+			' is shown, since Mono's libgdiplus corrupts its heap rotating a drawn 24-bit image
+			' (JPEG, BMP); the file is closed once the copy is made.
+			Using img As Image = Image.FromFile(str)
+				PictureBox1.Image = New Bitmap(img)
+			End Using
 		Catch ex As System.IO.FileNotFoundException
 			'フォーム3のPictureBox1ダブルクリックで開いたディレクトリ内の
 			'画像ファイルをすべて消した場合に起こる例外

@@ -86,7 +86,11 @@ Module Module7
     Public Function ShowPicture(ByVal str As String) As Boolean
 
         Try
-            Form1.PictureBox1.Image = Image.FromFile(str)
+            ' A 32-bit copy is shown, since Mono's libgdiplus corrupts its heap rotating a drawn
+            ' 24-bit image (JPEG, BMP); the file is closed once the copy is made.
+            Using img As Image = Image.FromFile(str)
+                Form1.PictureBox1.Image = New Bitmap(img)
+            End Using
             Form1.PictureBox2.Top = -40
         Catch ex As System.IO.FileNotFoundException
             flagMouseLongDown = False

@@ -1,9 +1,9 @@
 Public Class PictureTests
-    ''' <summary>Opens a folder of three pictures in the detail view, with the inner pane off.</summary>
+    ''' <summary>Opens a folder of three pictures, the last a JPEG, in the detail view, with the inner pane off.</summary>
     Private Function ThreePictures() As String()
         Start()
         Ui(Sub() Main.CheckBox2.Checked = False)
-        Dim dir As String = MakeFolder("p0.png", "p1.png", "p2.png")
+        Dim dir As String = MakeFolder("p0.png", "p1.png", "p2.jpg")
         Ui(Sub() Main.ComboBox2.SelectedIndex = 3)
         OpenFolder(dir)
         Return Ui(Function() Main.ListBox2.Items.Cast(Of Object).Select(Function(i) i.ToString()).ToArray())

@@ -223,13 +223,13 @@ Friend Module Viewer
         Return AnswerAll(Sub() Main.終了XToolStripMenuItem.PerformClick())
     End Function
 
-    ''' <summary>A new folder under the temp folder holding a small PNG picture under each name.</summary>
+    ''' <summary>A new folder under the temp folder holding a small picture under each name: JPEG for .jpg, else PNG.</summary>
     Public Function MakeFolder(ByVal ParamArray names As String()) As String
         Dim dir As String = Path.Combine(Path.GetTempPath(), "viewer" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Directory.CreateDirectory(dir)
         For i As Integer = 0 To names.Length - 1
             Using bmp As New Bitmap(20 + i, 10 + i)
-                bmp.Save(Path.Combine(dir, names(i)), Imaging.ImageFormat.Png)
+                bmp.Save(Path.Combine(dir, names(i)), If(names(i).EndsWith(".jpg"), Imaging.ImageFormat.Jpeg, Imaging.ImageFormat.Png))
             End Using
         Next
         Return dir
