@@ -90,7 +90,7 @@ Partial Public Class Form1
         'ノードのドラッグを始める
         If (tree.DoDragDrop(e.Item, DragDropEffects.All) And DragDropEffects.Move) = DragDropEffects.Move Then
             'ドラッグが成功したときノードを削除
-            tree.Nodes.Remove(DirectCast(e.Item, TreeNode))
+            DirectCast(e.Item, TreeNode).Remove()
         End If
 
     End Sub

@@ -404,7 +404,7 @@ Module Module5
             ndCutTargetNode = treeNodeCopyAndCutAndPast
             ndCutTargetNode.Remove()
             Form1.TreeView1.SelectedNode = ndCutTargetNode
-            ndParentNode.Nodes.Insert(Form1.TreeView1.SelectedNode.Index + 1, ndCutTargetNode)
+            ndParentNode.Nodes.Insert(ndSelectedNode.Index + 1, ndCutTargetNode)
             treeNodeCopyAndCutAndPast = Nothing
             flagBookMarkChange = True
             Exit Sub
@@ -533,7 +533,7 @@ Module Module5
             ndCutTargetNode = treeNodeCopyAndCutAndPast
             ndCutTargetNode.Remove()
             Form1.TreeView1.SelectedNode = ndCutTargetNode
-            ndParentNode.Nodes.Insert(Form1.TreeView1.SelectedNode.Index + 1, ndCutTargetNode)
+            ndParentNode.Nodes.Insert(ndSelectedNode.Index + 1, ndCutTargetNode)
             treeNodeCopyAndCutAndPast = Nothing
             flagBookMarkChange = True
             Exit Sub

@@ -85,6 +85,7 @@ Module Module7
 
     Public Function ShowPicture(ByVal str As String) As Boolean
 
+        If str Is Nothing Then Return False ' no item selected: nothing to show, and no message
         Try
             ' A 32-bit copy is shown, since Mono's libgdiplus corrupts its heap rotating a drawn
             ' 24-bit image (JPEG, BMP); the file is closed once the copy is made.

@@ -105,12 +105,16 @@ Public Class FavouritesTests
         Menu(n(2), "コピー")
         Menu(n(1), "貼り付け")
         Assert.Equal("n2,n0,n1,n2", texts(list))
+        Menu(n(2), "切り取り")
+        Menu(n(1), "貼り付け")
+        Assert.Equal("n0,n1,n2,n2", texts(list))
+        Assert.Same(n(2), Ui(Function() list.Nodes(2)))
         Ui(Sub() Main.TreeView1.Nodes(0).ContextMenuStrip.Items(5).PerformClick())
         Dim list2 As TreeNode = Ui(Function() Main.TreeView1.Nodes(0).Nodes(1))
         Assert.Equal("リスト２", Ui(Function() list2.Text))
         Menu(n(0), "切り取り")
         Menu(list2, "貼り付け")
-        Assert.Equal("n2,n1,n2", texts(list))
+        Assert.Equal("n1,n2,n2", texts(list))
         Assert.Equal("n0", texts(list2))
         Menu(n(1), "削除")
         Assert.Equal("n2,n2", texts(list))
@@ -142,7 +146,7 @@ Public Class FavouritesTests
     End Sub
 
     <Fact>
-    Public Sub ANodeDroppedOnAPictureIsCopiedAfterIt()
+    Public Sub ANodeDraggedOntoAPictureMovesAfterIt()
         NewListAndPictures()
         Dim list As TreeNode = Target()
         Dim n As TreeNode() = Ui(Function() {list.Nodes.Add("n0"), list.Nodes.Add("n1")})
@@ -152,9 +156,17 @@ Public Class FavouritesTests
                Next
                list.Expand()
            End Sub)
-        Dim dropAt As Point = Ui(Function() Main.TreeView1.PointToScreen(New Point(n(1).Bounds.X + 2, n(1).Bounds.Y + 2)))
-        Fire(Main.TreeView1, "OnDragDrop", New DragEventArgs(New DataObject(n(0)), 0, dropAt.X, dropAt.Y, DragDropEffects.All, DragDropEffects.Move))
-        Assert.Equal("n0,n1,n0", Ui(Function() String.Join(",", list.Nodes.Cast(Of TreeNode).Select(Function(x) x.Text))))
+        Dim at As Func(Of TreeNode, String) = Function(nd) Ui(Function()
+                                                                  Dim p As Point = Main.TreeView1.PointToScreen(New Point(nd.Bounds.X + 5, nd.Bounds.Y + 5))
+                                                                  Return p.X & " " & p.Y
+                                                              End Function)
+        ' A plain drag by the pointer, as a user makes it: press on n0, move onto n1, release. The
+        ' picture window, open since the start, would cover the tree.
+        Ui(Sub() If f2 IsNot Nothing Then f2.Close())
+        Dim from As String = at(n(0)), onto As String = at(n(1))
+        Process.Start("xdotool", "mousemove " & from & " mousedown 1 sleep 0.3 mousemove_relative 0 8 sleep 0.3 mousemove " & onto & " sleep 0.3 mousemove_relative 1 1 sleep 0.5 mouseup 1").WaitForExit()
+        Assert.True(WaitFor(Function() list.Nodes.Count = 2 AndAlso list.Nodes(1).Text = "n0", 10000))
+        Assert.Equal("n1,n0", Ui(Function() String.Join(",", list.Nodes.Cast(Of TreeNode).Select(Function(x) x.Text))))
         Assert.True(Ui(Function() flagBookMarkChange))
     End Sub
 End Class

@@ -67,7 +67,12 @@ Public Class ViewTests
         Assert.True(Ui(Function() Main.SplitContainer2.Panel1Collapsed AndAlso Not Main.TreeView1.Visible))
         Ui(Sub() Main.CheckBox1.Checked = True)
         Assert.False(Ui(Function() Main.SplitContainer2.Panel1Collapsed))
-        AnswerAll(Sub() Main.CheckBox2.Checked = True)
+        Ui(Sub()
+               Main.CheckBox2.Checked = False
+               Main.ListBox2.ClearSelected()
+           End Sub)
+        ' With no picture selected the pane opens empty, without a message.
+        Assert.Empty(AnswerAll(Sub() Main.CheckBox2.Checked = True))
         Assert.False(Ui(Function() Main.SplitContainer4.Panel2Collapsed))
         Assert.True(Ui(Function() Main.PictureBox1.Visible))
         AnswerAll(Sub() Main.CheckBox2.Checked = False)
