@@ -323,6 +323,15 @@ CleanUp:
 	End Sub
 
 	Private Sub Form2_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
+		' Mono hands a wheel turn to the focused control, this form, and not to the control under
+		' the pointer: it goes on to that control's handler with the pointer's place in it.
+		Dim pt As Point = PictureBox1.PointToClient(Control.MousePosition)
+		If PictureBox1.ClientRectangle.Contains(pt) Then
+			PictureBox1_MouseWheel(PictureBox1, New MouseEventArgs(e.Button, e.Clicks, pt.X, pt.Y, e.Delta))
+		Else
+			pt = Panel1.PointToClient(Control.MousePosition)
+			Panel1_MouseWheel(Panel1, New MouseEventArgs(e.Button, e.Clicks, pt.X, pt.Y, e.Delta))
+		End If
 	End Sub
 
 	Private Sub PictureBox1_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseWheel

@@ -161,10 +161,13 @@ Public Class FavouritesTests
                                                                   Return p.X & " " & p.Y
                                                               End Function)
         ' A plain drag by the pointer, as a user makes it: press on n0, move onto n1, release. The
-        ' picture window, open since the start, would cover the tree.
-        Ui(Sub() If f2 IsNot Nothing Then f2.Close())
+        ' tree is shown, and the picture window, open since the start, would cover it.
+        Ui(Sub()
+               If f2 IsNot Nothing Then f2.Close()
+               Main.CheckBox1.Checked = True
+           End Sub)
         Dim from As String = at(n(0)), onto As String = at(n(1))
-        Process.Start("xdotool", "mousemove " & from & " mousedown 1 sleep 0.3 mousemove_relative 0 8 sleep 0.3 mousemove " & onto & " sleep 0.3 mousemove_relative 1 1 sleep 0.5 mouseup 1").WaitForExit()
+        XInput("mousemove " & from & " mousedown 1 sleep 0.3 mousemove_relative 0 8 sleep 0.3 mousemove " & onto & " sleep 0.3 mousemove_relative 1 1 sleep 0.5 mouseup 1")
         Assert.True(WaitFor(Function() list.Nodes.Count = 2 AndAlso list.Nodes(1).Text = "n0", 10000))
         Assert.Equal("n1,n0", Ui(Function() String.Join(",", list.Nodes.Cast(Of TreeNode).Select(Function(x) x.Text))))
         Assert.True(Ui(Function() flagBookMarkChange))

@@ -56,11 +56,11 @@ Public Class PictureTests
         Dim w0 As Integer = Ui(Function() f2.PictureBox1.Width)
         Key(f2, Keys.Up)
         Assert.Equal(CInt(w0 * appSettings.zoomAmount), Ui(Function() f2.PictureBox1.Width), 2)
-        Dim centre As Point = Ui(Function() New Point(f2.PictureBox1.Width \ 2, f2.PictureBox1.Height \ 2))
-        For i As Integer = 1 To 2
-            Fire(f2.PictureBox1, "OnMouseWheel", New MouseEventArgs(MouseButtons.None, 0, centre.X, centre.Y, 120))
-        Next
-        Assert.True(Ui(Function() f2.PictureBox1.Width) > CInt(w0 * appSettings.zoomAmount) + 2)
+        ' A wheel notch over the picture, which Mono hands to the window with the focus.
+        Dim w1 As Integer = Ui(Function() f2.PictureBox1.Width)
+        Ui(Sub() flagZoomIn = True)
+        XInput("mousemove " & Centre(f2.Panel1) & " click 4")
+        Assert.Equal(CInt(w1 * appSettings.zoomAmount), Ui(Function() f2.PictureBox1.Width))
         For i As Integer = 1 To 60
             Key(f2, Keys.Down)
         Next
@@ -158,6 +158,26 @@ Public Class PictureTests
         Assert.Equal(New Size(before.Height, before.Width), Ui(Function() Main.PictureBox1.Image.Size))
         AnswerAll(Sub() Main.PictureBox2.GetType().GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main.PictureBox2, {Mouse(MouseButtons.Left, 180)}))
         Assert.Equal(files(2), Ui(Function() ndBookMarkList.LastNode.ToolTipText))
+    End Sub
+
+    <Fact>
+    Public Sub TheWheelAndShiftCtrlArrowsReachTheInnerPictureWhileTheListHasTheFocus()
+        ThreePictures()
+        Ui(Sub() Main.CheckBox2.Checked = True)
+        DoubleClickRow(2)
+        Ui(Sub()
+               Main.ListView3.Focus()
+               flagZoomIn = True
+           End Sub)
+        Dim w0 As Integer = Ui(Function() Main.PictureBox1.Width)
+        XInput("mousemove " & Centre(Main.PictureBox1) & " click 4")
+        Assert.Equal(CInt(w0 * appSettings.zoomAmount), Ui(Function() Main.PictureBox1.Width))
+        ' A notch over the list, here near its right edge, is the list's own.
+        XInput("mousemove " & Centre(Main.ListView3) & " mousemove_relative " & Ui(Function() Main.ListView3.Width \ 2 - 10) & " 0 click 5 click 5")
+        Assert.Equal(CInt(w0 * appSettings.zoomAmount), Ui(Function() Main.PictureBox1.Width))
+        Dim left As Integer = Ui(Function() Main.PictureBox1.Left)
+        XInput("key shift+ctrl+Left")
+        Assert.Equal(left - 10, Ui(Function() Main.PictureBox1.Left))
     End Sub
 
     <Fact>

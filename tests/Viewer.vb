@@ -170,6 +170,20 @@ Friend Module Viewer
         Ui(Sub() target.GetType().GetMethod(onMethod, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(target, {e}))
     End Sub
 
+    ''' <summary>Input through X by xdotool's arguments, which X and Mono deliver as they deliver a user's.</summary>
+    Public Sub XInput(ByVal args As String)
+        Process.Start("xdotool", args).WaitForExit()
+        Pump()
+    End Sub
+
+    ''' <summary>The screen point of a control's centre, as xdotool's "x y".</summary>
+    Public Function Centre(ByVal c As Control) As String
+        Return Ui(Function()
+                      Dim p As Point = c.PointToScreen(New Point(c.Width \ 2, c.Height \ 2))
+                      Return p.X & " " & p.Y
+                  End Function)
+    End Function
+
     Public Function Mouse(ByVal button As MouseButtons, Optional ByVal x As Integer = 1, Optional ByVal y As Integer = 1) As MouseEventArgs
         Return New MouseEventArgs(button, 1, x, y, 0)
     End Function
