@@ -87,11 +87,13 @@ Module Module7
 
         If str Is Nothing Then Return False ' no item selected: nothing to show, and no message
         Try
-            ' A 32-bit copy is shown, since Mono's libgdiplus corrupts its heap rotating a drawn
-            ' 24-bit image (JPEG, BMP); the file is closed once the copy is made.
-            Using img As Image = Image.FromFile(str)
-                Form1.PictureBox1.Image = New Bitmap(img)
-            End Using
+            ' A still picture is shown as a 32-bit copy, since Mono's libgdiplus corrupts its heap
+            ' rotating a drawn 24-bit image (JPEG, BMP), and its file is closed once the copy is
+            ' made; an animated picture is shown itself, so that it plays, and its file stays open
+            ' while it is shown.
+            Dim img As Image = Image.FromFile(str)
+            Form1.PictureBox1.Image = If(ImageAnimator.CanAnimate(img), img, New Bitmap(img))
+            If Form1.PictureBox1.Image IsNot img Then img.Dispose()
             Form1.PictureBox2.Top = -40
         Catch ex As System.IO.FileNotFoundException
             flagMouseLongDown = False

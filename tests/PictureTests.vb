@@ -79,6 +79,33 @@ Public Class PictureTests
     End Sub
 
     <Fact>
+    Public Sub AnAnimatedGifKeepsItsFramesInForm2AndRotates()
+        Start()
+        Ui(Sub() Main.CheckBox2.Checked = False)
+        Dim dir As String = MakeFolder()
+        ' A looping 16x8 GIF of two frames, red then blue, 0.4 s each; each pixel is coded as LZW clear + colour.
+        Dim gif As New List(Of Byte)(Text.Encoding.ASCII.GetBytes("GIF89a"))
+        gif.AddRange({16, 0, 8, 0, &H80, 0, 0, 255, 0, 0, 0, 0, 255, &H21, &HFF, 11})
+        gif.AddRange(Text.Encoding.ASCII.GetBytes("NETSCAPE2.0"))
+        gif.AddRange({3, 1, 0, 0, 0})
+        For Each pixels As Byte() In {New Byte() {4, &H41, &H10}, New Byte() {&HC, &HC3, &H30}}
+            gif.AddRange({&H21, &HF9, 4, 0, 40, 0, 0, 0, &H2C, 0, 0, 0, 0, 16, 0, 8, 0, 0, 2, 97})
+            For i As Integer = 1 To 32
+                gif.AddRange(pixels)
+            Next
+            gif.AddRange({5, 0})
+        Next
+        gif.Add(&H3B)
+        File.WriteAllBytes(Path.Combine(dir, "a.gif"), gif.ToArray())
+        Ui(Sub() Main.ComboBox2.SelectedIndex = 3)
+        OpenFolder(dir)
+        DoubleClickRow(0)
+        Assert.Equal(2, Ui(Function() f2.PictureBox1.Image.GetFrameCount(Imaging.FrameDimension.Time)))
+        Key(f2, Keys.R)
+        Assert.Equal(New Size(8, 16), Ui(Function() f2.PictureBox1.Image.Size))
+    End Sub
+
+    <Fact>
     Public Sub ResizingForm2WithFitOnRefitsThePicture()
         ThreePictures()
         Ui(Sub() appSettings.flagForm3CheckBox5 = True)
