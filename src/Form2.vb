@@ -166,13 +166,8 @@ CleanUp:
 	Public Function ShowPicture(ByVal str As String) As Boolean
 		'イメージファイルをPictureBox1にロード
 		Try
-			' Image.FromFile throws OutOfMemoryException for a file it cannot decode. A still picture
-			' is shown as a 32-bit copy, since Mono's libgdiplus corrupts its heap rotating a drawn
-			' 24-bit image (JPEG, BMP), and its file is closed once the copy is made; an animated
-			' picture is shown itself, so that it plays, and its file stays open while it is shown.
-			Dim img As Image = Image.FromFile(str)
-			PictureBox1.Image = If(ImageAnimator.CanAnimate(img), img, New Bitmap(img))
-			If PictureBox1.Image IsNot img Then img.Dispose()
+			' Image.FromFile throws OutOfMemoryException for a file it cannot decode.
+			PictureBox1.Image = ImageFromFileToShow(str)
 		Catch ex As System.IO.FileNotFoundException
 			'フォーム3のPictureBox1ダブルクリックで開いたディレクトリ内の
 			'画像ファイルをすべて消した場合に起こる例外

@@ -83,17 +83,22 @@ Module Module7
         Return rect
     End Function
 
+    ' A still picture is shown as a 32-bit copy, since Mono's libgdiplus corrupts its heap
+    ' rotating a drawn 24-bit image (JPEG, BMP), and its file is closed once the copy is made; an
+    ' animated picture is shown itself, so that it plays, and its file stays open while it is shown.
+    Public Function ImageFromFileToShow(ByVal str As String) As Image
+        Dim img As Image = Image.FromFile(str)
+        If ImageAnimator.CanAnimate(img) Then Return img
+        Using img
+            Return New Bitmap(img)
+        End Using
+    End Function
+
     Public Function ShowPicture(ByVal str As String) As Boolean
 
         If str Is Nothing Then Return False ' no item selected: nothing to show, and no message
         Try
-            ' A still picture is shown as a 32-bit copy, since Mono's libgdiplus corrupts its heap
-            ' rotating a drawn 24-bit image (JPEG, BMP), and its file is closed once the copy is
-            ' made; an animated picture is shown itself, so that it plays, and its file stays open
-            ' while it is shown.
-            Dim img As Image = Image.FromFile(str)
-            Form1.PictureBox1.Image = If(ImageAnimator.CanAnimate(img), img, New Bitmap(img))
-            If Form1.PictureBox1.Image IsNot img Then img.Dispose()
+            Form1.PictureBox1.Image = ImageFromFileToShow(str)
             Form1.PictureBox2.Top = -40
         Catch ex As System.IO.FileNotFoundException
             flagMouseLongDown = False
