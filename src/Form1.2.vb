@@ -615,13 +615,16 @@ Partial Public Class Form1
 
         Dim strTmp As String
         ' In mode 2, the ListView1 index is used as a ListBox2 index. The path is read from
-        ' ListBox2, and its selection is kept in step.
+        ' ListBox2, and its selection is kept in step. In other modes its items do not follow
+        ' ListBox2, so nothing is opened.
         If flagForm3RadioButton = 2 Then
             If ListView1.SelectedItems.Count = 0 Then Exit Sub
             Dim intSelectNum As Integer
             intSelectNum = ListView1.SelectedItems(0).Index
             strTmp = ListBox2.Items(intSelectNum).ToString()
             ListBox2.SetSelected(ListView1.SelectedItems(0).Index, True)
+        Else
+            Exit Sub
         End If
 
         ' When checked, the picture opens in this form. Otherwise it opens in Form2.
@@ -703,6 +706,7 @@ Partial Public Class Form1
             thumbnail1(e.ItemIndex) = createThumbnail(img,
                                   appSettings.intThumbnailWidth,
                                   appSettings.intThumbnailHeight)
+            img.Dispose()
         End If
 
         'アイテムの状態によって、背景色を決定する
@@ -713,7 +717,9 @@ Partial Public Class Form1
             Dim rectTmp As New Rectangle(e.Bounds.X, e.Bounds.Y,
                                       appSettings.intThumbnailWidth + 4,
                                       appSettings.intThumbnailHeight + 4)
-            e.Graphics.FillRectangle(New SolidBrush(colorThumbnaiSelectedBorderColor), rectTmp)
+            Using sb As New SolidBrush(colorThumbnaiSelectedBorderColor)
+                e.Graphics.FillRectangle(sb, rectTmp)
+            End Using
         Else
             Using sb As New SolidBrush(colorThumbnaiMargin)
                 ' An unselected item fills only the area the image covers, at offset 2.
@@ -743,13 +749,15 @@ Partial Public Class Form1
                 ' The caption starts 5 px below the image and fills the rest of the item height.
                 ' With an item height of 120 and a thumbnail height of 75, the caption box is 40
                 ' px high and starts at Y + 80.
-                e.Graphics.DrawString(e.Item.Text, ListView1.Font,
-                                      New SolidBrush(colorThumbnailVirtualSelectedFontColor),
-                                      New RectangleF(e.Bounds.X, e.Bounds.Y + mDrawImageRectangle.Height + 5, e.Bounds.Width, e.Bounds.Height - mDrawImageRectangle.Height - 5), sf)
+                Using sb As New SolidBrush(colorThumbnailVirtualSelectedFontColor)
+                    e.Graphics.DrawString(e.Item.Text, ListView1.Font, sb,
+                                          New RectangleF(e.Bounds.X, e.Bounds.Y + mDrawImageRectangle.Height + 5, e.Bounds.Width, e.Bounds.Height - mDrawImageRectangle.Height - 5), sf)
+                End Using
             Else
-                e.Graphics.DrawString(e.Item.Text, ListView1.Font,
-                                      New SolidBrush(colorThumbnailVirtualFontColor),
-                                      New RectangleF(e.Bounds.X, e.Bounds.Y + mDrawImageRectangle.Height + 5, e.Bounds.Width, e.Bounds.Height - mDrawImageRectangle.Height - 5), sf)
+                Using sb As New SolidBrush(colorThumbnailVirtualFontColor)
+                    e.Graphics.DrawString(e.Item.Text, ListView1.Font, sb,
+                                          New RectangleF(e.Bounds.X, e.Bounds.Y + mDrawImageRectangle.Height + 5, e.Bounds.Width, e.Bounds.Height - mDrawImageRectangle.Height - 5), sf)
+                End Using
             End If
         End If
         flagDrawItemNow = False

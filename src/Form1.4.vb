@@ -18,13 +18,15 @@ Partial Public Class Form1
                         Dim top As Integer = DirListBox1.GetItemHeight(0) * count
                         ' A right click within 2 pixels of the selected row opens the folder menu.
                         ' A click elsewhere selects the row under the cursor instead. Nothing
-                        ' happens when the selection is scrolled above the top.
+                        ' happens when the selection is scrolled above the top, or below the
+                        ' last row.
                         If top - 2 < e.Y AndAlso top + DirListBox1.GetItemHeight(0) + 2 > e.Y Then
                             ctMenuStrip_f1_DirListBox.Show(DirListBox1, New Point(e.X, e.Y))
                             Return
                         End If
 
                         Dim currentIndex As Integer = DirListBox1.IndexFromPoint(New System.Drawing.Point(e.X, e.Y))
+                        If currentIndex < 0 Then Return
                         DirListBox1.SelectedIndex = currentIndex
 
                         If Button3.Enabled = False Then
@@ -322,7 +324,7 @@ Partial Public Class Form1
     End Sub
 
     '子ノードかどうか調べる
-    Private Shared Function IsChildNode(ByVal parentNode As TreeNode, ByVal childNode As TreeNode) As Boolean
+    Friend Shared Function IsChildNode(ByVal parentNode As TreeNode, ByVal childNode As TreeNode) As Boolean
         ' Returns True when parentNode is any ancestor of childNode, walking up until a node has
         ' no parent.
         If childNode.Parent Is parentNode Then
@@ -390,22 +392,22 @@ Partial Public Class Form1
         Dim strndBookMarkListOld As String = ndBookMarkList.Name.ToString()
 
         Dim myTreeView As New TreeView()
-        myTreeView.Nodes.Add(CType(TreeView1.TopNode.Clone, TreeNode))
+        myTreeView.Nodes.Add(CType(TreeView1.Nodes(0).Clone, TreeNode))
         Dim flagResult As Boolean = FuncLoadTreeViewFromXML()
 
         If flagResult = False Then
             MessageBox.Show("お気に入りリストを記録したXMLファイルの読み込みに失敗しました" + vbCrLf + "元のお気に入りリストに戻します")
             TreeView1.Nodes.Clear()
-            TreeView1.Nodes.Add(myTreeView.TopNode.Clone)
-            TreeView1.TopNode.Expand()
-            TreeView1.TopNode.Nodes(0).Expand()
-            ndBookMarkList = TreeView1.TopNode.Nodes.Find(strndBookMarkListOld, True)(0)
+            TreeView1.Nodes.Add(myTreeView.Nodes(0).Clone)
+            TreeView1.Nodes(0).Expand()
+            TreeView1.Nodes(0).Nodes(0).Expand()
+            ndBookMarkList = TreeView1.Nodes(0).Nodes.Find(strndBookMarkListOld, True)(0)
             Exit Sub
         End If
         FuncSettingContextMenuStrip()
         ' After a load, the root's Tag must hold the Name of a node somewhere in the tree. That
         ' node becomes the open list.
-        ndBookMarkList = TreeView1.TopNode.Nodes.Find(TreeView1.Nodes(0).Tag.ToString(), True)(0)
+        ndBookMarkList = TreeView1.Nodes(0).Nodes.Find(TreeView1.Nodes(0).Tag.ToString(), True)(0)
         FuncTreeViewOpen()
 
         strBookMarkFileName = "(TreeView.xml)"
@@ -453,7 +455,7 @@ Partial Public Class Form1
             End If
         End If
         FuncSettingContextMenuStrip()
-        ndBookMarkList = TreeView1.TopNode.Nodes.Find(TreeView1.Nodes(0).Tag.ToString(), True)(0)
+        ndBookMarkList = TreeView1.Nodes(0).Nodes.Find(TreeView1.Nodes(0).Tag.ToString(), True)(0)
         FuncTreeViewOpen()
 
         strBookMarkFileName = "(TreeView.xml)"
@@ -479,7 +481,7 @@ Partial Public Class Form1
         Dim strndBookMarkListOld As String = ndBookMarkList.Name.ToString()
 
         Dim myTreeView As New TreeView()
-        myTreeView.Nodes.Add(CType(TreeView1.TopNode.Clone, TreeNode))
+        myTreeView.Nodes.Add(CType(TreeView1.Nodes(0).Clone, TreeNode))
         ' TreeView1 is cleared and filled in place, so after a failed load the tree is empty until
         ' the backup clone is put back.
         TreeView1.Nodes.Clear()
@@ -489,23 +491,23 @@ Partial Public Class Form1
         If flagResult = False Then
             MessageBox.Show("お気に入りリストを記録したXMLファイルの読み込みに失敗しました" + vbCrLf + "元のお気に入りリストに戻します")
             TreeView1.Nodes.Clear()
-            TreeView1.Nodes.Add(myTreeView.TopNode.Clone)
-            TreeView1.TopNode.Expand()
-            TreeView1.TopNode.Nodes(0).Expand()
-            ndBookMarkList = TreeView1.TopNode.Nodes.Find(strndBookMarkListOld, True)(0)
+            TreeView1.Nodes.Add(myTreeView.Nodes(0).Clone)
+            TreeView1.Nodes(0).Expand()
+            TreeView1.Nodes(0).Nodes(0).Expand()
+            ndBookMarkList = TreeView1.Nodes(0).Nodes.Find(strndBookMarkListOld, True)(0)
             Exit Sub
         End If
 
         ' A file that parses can still be refused when its node structure does not pass
         ' FuncCheckTreeViewNodeCorrect. The same restore then follows.
-        Dim flagResult3 As Boolean = FuncCheckTreeViewNodeCorrect(TreeView1.TopNode)
+        Dim flagResult3 As Boolean = FuncCheckTreeViewNodeCorrect(TreeView1.Nodes(0))
         If flagResult3 = False Then
             MessageBox.Show("お気に入りリストを記録したXMLファイルの読み込みに失敗しました" + vbCrLf + "元のお気に入りリストに戻します")
             TreeView1.Nodes.Clear()
-            TreeView1.Nodes.Add(myTreeView.TopNode.Clone)
-            TreeView1.TopNode.Expand()
-            TreeView1.TopNode.Nodes(0).Expand()
-            ndBookMarkList = TreeView1.TopNode.Nodes.Find(strndBookMarkListOld, True)(0)
+            TreeView1.Nodes.Add(myTreeView.Nodes(0).Clone)
+            TreeView1.Nodes(0).Expand()
+            TreeView1.Nodes(0).Nodes(0).Expand()
+            ndBookMarkList = TreeView1.Nodes(0).Nodes.Find(strndBookMarkListOld, True)(0)
             Exit Sub
         End If
         strBookMarkFileName = "(" + Path.GetFileName(ofd.FileName) + ")"
@@ -518,7 +520,7 @@ Partial Public Class Form1
         TreeView1.Nodes(0).ToolTipText = ofd.FileName
 
         FuncSettingContextMenuStrip()
-        ndBookMarkList = TreeView1.TopNode.Nodes.Find(TreeView1.Nodes(0).Tag.ToString(), True)(0)
+        ndBookMarkList = TreeView1.Nodes(0).Nodes.Find(TreeView1.Nodes(0).Tag.ToString(), True)(0)
         FuncTreeViewOpen()
     End Sub
 
@@ -656,7 +658,9 @@ Partial Public Class Form1
                     ' above the panel, centred. For example, a panel 800 wide and a box 100 wide
                     ' give Left 350.
                     PictureBox2.Top = -40
+                    Dim imgOld As Image = PictureBox2.Image
                     PictureBox2.Image = DirectCast(imgBookmark2.Clone(), Image)
+                    If imgOld IsNot Nothing Then imgOld.Dispose()
                     PictureBox2.Left = CInt(SplitContainer4.Panel2.Width / 2 - PictureBox2.Width / 2)
                 End If
             End If

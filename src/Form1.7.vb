@@ -157,9 +157,9 @@ Partial Public Class Form1
 
             ' All lists are removed. One new list node with image 3 is then added, which is the
             ' list kind the tree checks accept.
-            TreeView1.TopNode.Nodes.Clear()
+            TreeView1.Nodes(0).Nodes.Clear()
 
-            Dim nd As TreeNode = TreeView1.TopNode
+            Dim nd As TreeNode = TreeView1.Nodes(0)
 
             Dim nd2 As New TreeNode
             nd2.Name = (Rnd() * 10000000).ToString()
@@ -174,7 +174,7 @@ Partial Public Class Form1
             nd2.ToolTipText = nd2.Name
 
             TreeView1.Nodes(0).Nodes.Add(nd2)
-            'この場合TreeViewの最上段にあるNodeをTopNodeとします。
+            'この場合TreeViewの最上段にあるNodeをNodes(0)とします。
             ndBookMarkList = nd.Nodes(0)
             nd.Expand()
         End If
@@ -204,7 +204,7 @@ Partial Public Class Form1
     End Sub
     Public Function FuncCheckTreeViewNodeCount(ByVal copyNd As TreeNode) As Boolean
 
-        Dim topNd As TreeNode = TreeView1.TopNode
+        Dim topNd As TreeNode = TreeView1.Nodes(0)
         Dim totalNodeNum As Integer = 0
 
         ' This counts only four levels under the top node, and the top node itself is not counted.
@@ -506,6 +506,7 @@ Partial Public Class Form1
         Dim f4 As New Form4
 
         f4.ShowDialog(Me)
+        f4.Dispose()
 
     End Sub
 

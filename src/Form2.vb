@@ -199,7 +199,9 @@ CleanUp:
 			PictureBox1.Image = CType(imgError.Clone, Image)																		'エラー画像を設定
 			Return False
 		Catch ex As Exception
-			' For any other error the previous picture, title and Label1 stay as they were.
+			' For any other error the previous picture, title and Label1 stay as they were, and
+			' the user is told while no slide show runs.
+			If Not (Form1.Timer2.Enabled) Then MessageBox.Show("ファイルを開けません", "確認", MessageBoxButtons.OK)
 			Return False
 		End Try
 
@@ -1102,9 +1104,12 @@ CleanUp:
 			' that into False.
 			Dim rect As Rectangle = New Rectangle(sp.X, sp.Y, fm2.PictureBox2.Width(), fm2.PictureBox2.Height())
 			Dim bmND As Bitmap = bmp1.Clone(rect, bmp1.PixelFormat)
+			bmp1.Dispose()
 
 			'BackgroundImageに表示
+			Dim imgOld As Image = fm2.PictureBox2.BackgroundImage
 			fm2.PictureBox2.BackgroundImage = bmND
+			If imgOld IsNot Nothing Then imgOld.Dispose()
 			fm2.PictureBox2.Refresh()
 		Catch
 			Return False

@@ -16,55 +16,55 @@ Public Class Form3
     ''' <summary>
     ''' The checks run in on-screen order. The first failing field shows a message, takes focus and
     ''' returns, so nothing is applied unless every field passes. OrElse keeps Integer.Parse from
-    ''' running on text that failed IsNumeric.
+    ''' running on text that failed Integer.TryParse.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, _
                                 ByVal e As System.EventArgs) Handles Button1.Click
 
         '設定の判定
-        If Not IsNumeric(TextBox1.Text) OrElse Integer.Parse(TextBox1.Text) < 20 OrElse Integer.Parse(TextBox1.Text) > 5000 Then
+        If Not Integer.TryParse(TextBox1.Text, Nothing) OrElse Integer.Parse(TextBox1.Text) < 20 OrElse Integer.Parse(TextBox1.Text) > 5000 Then
             MessageBox.Show("長押時の次の画像への間隔は20から5000の範囲の数値を入力してください")
             TextBox1.Focus()
             Return
         End If
 
         '設定の判定
-        If Not IsNumeric(TextBox3.Text) OrElse Integer.Parse(TextBox3.Text) < 20 OrElse Integer.Parse(TextBox3.Text) > 5000 Then
+        If Not Integer.TryParse(TextBox3.Text, Nothing) OrElse Integer.Parse(TextBox3.Text) < 20 OrElse Integer.Parse(TextBox3.Text) > 5000 Then
             MessageBox.Show("長押し判定時間は20から5000の範囲の数値を入力してください")
             TextBox3.Focus()
             Return
         End If
 
         '設定の判定
-        If Not IsNumeric(TextBox4.Text) OrElse Integer.Parse(TextBox4.Text) < 0 OrElse Integer.Parse(TextBox4.Text) > 300 Then
+        If Not Integer.TryParse(TextBox4.Text, Nothing) OrElse Integer.Parse(TextBox4.Text) < 0 OrElse Integer.Parse(TextBox4.Text) > 300 Then
             MessageBox.Show("サムネイルの上の間隔は0から300の範囲の数値を入力してください")
             TextBox4.Focus()
             Return
         End If
 
         '設定の判定
-        If Not IsNumeric(TextBox5.Text) OrElse Integer.Parse(TextBox5.Text) < 0 OrElse Integer.Parse(TextBox5.Text) > 300 Then
+        If Not Integer.TryParse(TextBox5.Text, Nothing) OrElse Integer.Parse(TextBox5.Text) < 0 OrElse Integer.Parse(TextBox5.Text) > 300 Then
             MessageBox.Show("サムネイルの横の間隔は0から300の範囲の数値を入力してください")
             TextBox5.Focus()
             Return
         End If
 
         '設定の判定
-        If Not IsNumeric(TextBox6.Text) OrElse Integer.Parse(TextBox6.Text) < 10 OrElse Integer.Parse(TextBox6.Text) > 255 Then
+        If Not Integer.TryParse(TextBox6.Text, Nothing) OrElse Integer.Parse(TextBox6.Text) < 10 OrElse Integer.Parse(TextBox6.Text) > 255 Then
             MessageBox.Show("サムネイルの高さは20から255の範囲の数値を入力してください")
             TextBox6.Focus()
             Return
         End If
 
         '設定の判定
-        If Not IsNumeric(TextBox7.Text) OrElse Integer.Parse(TextBox7.Text) < 10 OrElse Integer.Parse(TextBox7.Text) > 255 Then
+        If Not Integer.TryParse(TextBox7.Text, Nothing) OrElse Integer.Parse(TextBox7.Text) < 10 OrElse Integer.Parse(TextBox7.Text) > 255 Then
             MessageBox.Show("サムネイルの横幅は20から255の範囲の数値を入力してください")
             TextBox7.Focus()
             Return
         End If
 
         '設定の判定
-        If Not IsNumeric(TextBox8.Text) OrElse Integer.Parse(TextBox8.Text) < 200 OrElse Integer.Parse(TextBox8.Text) > 20000 Then
+        If Not Integer.TryParse(TextBox8.Text, Nothing) OrElse Integer.Parse(TextBox8.Text) < 200 OrElse Integer.Parse(TextBox8.Text) > 20000 Then
             MessageBox.Show("スライドショーの時間間隔は200から20000の範囲の数値を入力してください")
             TextBox8.Focus()
             Return
@@ -495,7 +495,7 @@ Public Class Form3
                             ByVal e As System.EventArgs) Handles Button2.Click
 
         Dim cd As New ColorDialog()
-        cd.Color = TextBox1.BackColor
+        cd.Color = colorListView1And2BackColor
         Dim cust(15) As Integer
         ' Sixteen values, one for each custom colour slot in the dialog.
         cust = {&H33, &H66, &H99, &HCC, &H3300, &H3333, &H3366, &H3399, &H33CC, &H6600, &H6633, &H6666, &H6699, &H66CC, &H9900, &H9933}
@@ -519,7 +519,7 @@ Public Class Form3
                             ByVal e As System.EventArgs) Handles Button3.Click
 
         Dim cd As New ColorDialog()
-        cd.Color = TextBox1.BackColor
+        cd.Color = colorThumbnaiMargin
         Dim cust(15) As Integer
         cust = {&H33, &H66, &H99, &HCC, &H3300, &H3333, &H3366, &H3399, &H33CC, &H6600, &H6633, &H6666, &H6699, &H66CC, &H9900, &H9933}
         cd.AllowFullOpen = True
@@ -540,7 +540,7 @@ Public Class Form3
                             ByVal e As System.EventArgs) Handles Button4.Click
 
         Dim cd As New ColorDialog()
-        cd.Color = TextBox1.BackColor
+        cd.Color = colorThumbnaiSelectedBorderColor
         Dim cust(15) As Integer
         cust = {&H33, &H66, &H99, &HCC, &H3300, &H3333, &H3366, &H3399, &H33CC, &H6600, &H6633, &H6666, &H6699, &H66CC, &H9900, &H9933}
         cd.AllowFullOpen = True
@@ -561,7 +561,7 @@ Public Class Form3
                             ByVal e As System.EventArgs) Handles Button5.Click
 
         Dim cd As New ColorDialog()
-        cd.Color = TextBox1.BackColor
+        cd.Color = colorPictureBoxAndForm2BackColor
         Dim cust(15) As Integer
         cust = {&H33, &H66, &H99, &HCC, &H3300, &H3333, &H3366, &H3399, &H33CC, &H6600, &H6633, &H6666, &H6699, &H66CC, &H9900, &H9933}
         cd.AllowFullOpen = True
@@ -692,7 +692,7 @@ Public Class Form3
 
 
         Dim cd As New ColorDialog()
-        cd.Color = TextBox1.BackColor
+        cd.Color = colorThumbnailVirtualSelectedFontColor
         Dim cust(15) As Integer
         cust = {&H33, &H66, &H99, &HCC, &H3300, &H3333, &H3366, &H3399, &H33CC, &H6600, &H6633, &H6666, &H6699, &H66CC, &H9900, &H9933}
         cd.AllowFullOpen = True
@@ -713,7 +713,7 @@ Public Class Form3
                                     ByVal e As System.EventArgs) Handles Button9.Click
 
         Dim cd As New ColorDialog()
-        cd.Color = TextBox1.BackColor
+        cd.Color = colorThumbnailVirtualFontColor
         Dim cust(15) As Integer
         cust = {&H33, &H66, &H99, &HCC, &H3300, &H3333, &H3366, &H3399, &H33CC, &H6600, &H6633, &H6666, &H6699, &H66CC, &H9900, &H9933}
         cd.AllowFullOpen = True
@@ -729,6 +729,7 @@ Public Class Form3
 
     Private Sub Form3_FormClosed(sender As Object, _
                                     e As FormClosedEventArgs) Handles MyBase.FormClosed
+        flagForm3Open = False
         f3.Dispose()
     End Sub
 

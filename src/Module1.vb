@@ -906,6 +906,7 @@ Module Module1
         If strPath <> "" Then csx.strCurrentFolderPath = strPath
 
         queClassDrawThumbnail.Enqueue(csx)
+        Return True
 
     End Function
 
@@ -1294,8 +1295,9 @@ Module Module1
         'リソースを解放する
         img.Dispose()
         g.Dispose()
+        ia.Dispose()
 
-        img = CType(bmp2.Clone, Bitmap)
+        img = bmp2
 
 
     End Sub

@@ -148,7 +148,9 @@ Module Module2
         Dim thumbnail As New Bitmap(w, h)
         Dim g As Graphics = Graphics.FromImage(thumbnail)
         ' The fill paints the margin left around a picture whose aspect ratio differs from w × h.
-        g.FillRectangle(New SolidBrush(colorThumbnaiMargin), 0, 0, w, h)
+        Using sb As New SolidBrush(colorThumbnaiMargin)
+            g.FillRectangle(sb, 0, 0, w, h)
+        End Using
         ' Both sides are scaled by the smaller ratio, so the picture fits inside w × h with its
         ' aspect kept. The remaining margin is split evenly. For example, an 800×400 image in
         ' 160×120 gives scale 0.2, a 160×80 picture and a 20-pixel band above and below.
@@ -205,7 +207,9 @@ Module Module2
     Public Function createThumbnail0(ByRef image As Image, ByRef w As Integer, ByRef h As Integer) As Image
         Dim thumbnail As New Bitmap(w, h)
         Dim g As Graphics = Graphics.FromImage(thumbnail)
-        g.FillRectangle(New SolidBrush(colorThumbnaiMargin), 0, 0, w, h)
+        Using sb As New SolidBrush(colorThumbnaiMargin)
+            g.FillRectangle(sb, 0, 0, w, h)
+        End Using
         Dim scale As Double = w / image.Width
         Dim scale2 As Double = h / image.Height
 
@@ -219,7 +223,9 @@ Module Module2
     Public Function createThumbnail1(ByRef image As Image, ByRef w As Integer, ByRef h As Integer) As Image
         Dim thumbnail As New Bitmap(w, h)
         Dim g As Graphics = Graphics.FromImage(thumbnail)
-        g.FillRectangle(New SolidBrush(colorThumbnaiMargin), 0, 0, w, h)
+        Using sb As New SolidBrush(colorThumbnaiMargin)
+            g.FillRectangle(sb, 0, 0, w, h)
+        End Using
         Dim scale As Double = w / image.Width
         Dim scale2 As Double = h / image.Height
 
@@ -233,7 +239,9 @@ Module Module2
     Public Function createThumbnail2(ByRef image As Image, ByRef w As Integer, ByRef h As Integer) As Image
         Dim thumbnail As New Bitmap(w, h)
         Dim g As Graphics = Graphics.FromImage(thumbnail)
-        g.FillRectangle(New SolidBrush(colorThumbnaiMargin), 0, 0, w, h)
+        Using sb As New SolidBrush(colorThumbnaiMargin)
+            g.FillRectangle(sb, 0, 0, w, h)
+        End Using
         Dim scale As Double = w / image.Width
         Dim scale2 As Double = h / image.Height
 
@@ -247,7 +255,9 @@ Module Module2
     Public Function createThumbnail3(ByRef image As Image, ByRef w As Integer, ByRef h As Integer) As Image
         Dim thumbnail As New Bitmap(w, h)
         Dim g As Graphics = Graphics.FromImage(thumbnail)
-        g.FillRectangle(New SolidBrush(colorThumbnaiMargin), 0, 0, w, h)
+        Using sb As New SolidBrush(colorThumbnaiMargin)
+            g.FillRectangle(sb, 0, 0, w, h)
+        End Using
         Dim scale As Double = w / image.Width
         Dim scale2 As Double = h / image.Height
 
@@ -261,7 +271,9 @@ Module Module2
     Public Function createThumbnail4(ByRef image As Image, ByRef w As Integer, ByRef h As Integer) As Image
         Dim thumbnail As New Bitmap(w, h)
         Dim g As Graphics = Graphics.FromImage(thumbnail)
-        g.FillRectangle(New SolidBrush(colorThumbnaiMargin), 0, 0, w, h)
+        Using sb As New SolidBrush(colorThumbnaiMargin)
+            g.FillRectangle(sb, 0, 0, w, h)
+        End Using
         Dim scale As Double = w / image.Width
         Dim scale2 As Double = h / image.Height
 

@@ -18,7 +18,9 @@ Module Module3
         Dim g As Graphics = Graphics.FromImage(newImg)
 
         '画像を縮小して描画する
-        g.FillRectangle(New SolidBrush(colorThumbnaiMargin), 0, 0, w, h)
+        Using sb As New SolidBrush(colorThumbnaiMargin)
+            g.FillRectangle(sb, 0, 0, w, h)
+        End Using
         Dim rw As Double = CDbl(w) / image.Width
         Dim rh As Double = CDbl(h) / image.Height
         ' The smaller ratio keeps both sides inside the box. The larger one would crop.
@@ -125,7 +127,7 @@ Module Module3
 
             '同じ中身を比較している時の処理。
             If Me.fileNameNoneEx Is DirectCast(obj, FileListClass).fileNameNoneEx Then
-                MessageBox.Show("fileNameNoneExとobj.fileNameNoneExが同じです")
+                System.Diagnostics.Debug.WriteLine("fileNameNoneExとobj.fileNameNoneExが同じです")
                 Return 0
             End If
 

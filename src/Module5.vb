@@ -171,7 +171,7 @@ Module Module5
     End Sub
 
     Public Sub 折りたたむctMenuStripf1_0_Click(sender As Object, e As EventArgs)
-        Form1.TreeView1.TopNode.Collapse()
+        Form1.TreeView1.Nodes(0).Collapse()
     End Sub
 
     Public Sub 貼り付けctMenuStripf1_0_Click(sender As Object, e As EventArgs)
@@ -271,7 +271,7 @@ Module Module5
             newNodeName = newNodeName & strTexttoNum
             Dim flagExistNode = False
             Dim ndrItembind As TreeNode
-            For Each ndrItembind In Form1.TreeView1.TopNode.Nodes
+            For Each ndrItembind In Form1.TreeView1.Nodes(0).Nodes
                 If ndrItembind.Text = newNodeName Then
                     flagExistNode = True
                 End If
@@ -353,8 +353,8 @@ Module Module5
         ndParentNode = Form1.TreeView1.SelectedNode.Parent
 
         ndSelectedNode.Remove()
-        ' After Remove, LastNode.Index + 1 equals the new child count, so this appends.
-        ndParentNode.Nodes.Insert(ndParentNode.LastNode.Index + 1, ndSelectedNode)
+        ' After Remove, the new child count is the place after the last child, so this appends.
+        ndParentNode.Nodes.Insert(ndParentNode.Nodes.Count, ndSelectedNode)
         Form1.TreeView1.SelectedNode = ndSelectedNode
         flagBookMarkChange = True
     End Sub
@@ -488,7 +488,7 @@ Module Module5
         ndParentNode = Form1.TreeView1.SelectedNode.Parent
 
         ndSelectedNode.Remove()
-        ndParentNode.Nodes.Insert(ndParentNode.LastNode.Index + 1, ndSelectedNode)
+        ndParentNode.Nodes.Insert(ndParentNode.Nodes.Count, ndSelectedNode)
         Form1.TreeView1.SelectedNode = ndSelectedNode
         flagBookMarkChange = True
     End Sub
@@ -748,6 +748,9 @@ Module Module5
                     MessageBox.Show("「リスト」は3階層までしか作れません")
                     Exit Sub
                 End If
+                If ndSelectedNode Is ndCutTargetNode OrElse Form1.IsChildNode(ndCutTargetNode, ndSelectedNode) Then
+                    Exit Sub
+                End If
                 ndCutTargetNode.Remove()
                 ndSelectedNode.Nodes.Insert(0, ndCutTargetNode)
                 treeNodeCopyAndCutAndPast = Nothing
@@ -765,8 +768,8 @@ Module Module5
         ' Count of top-level lists, read before anything is removed.
         Dim intRootNodeCount As Integer = Form1.TreeView1.Nodes(0).Nodes.Count
         ' A list inside another list can always be deleted. A top-level list can be deleted only
-        ' while another top-level list remains. Deleting the favourites target leaves
-        ' ndBookMarkList without a Parent, which FuncCheckExistNode later detects.
+        ' while another top-level list remains. Deleting the favourites target, or a list holding
+        ' it, leaves ndBookMarkList outside the tree, which FuncCheckExistNode later detects.
         If Form1.TreeView1.SelectedNode.Parent.ImageIndex = 3 Then
             Form1.TreeView1.SelectedNode.Remove()
             flagBookMarkChange = True
@@ -859,7 +862,7 @@ Module Module5
         Form1.TreeView1.Nodes.Clear()
         If objTree.DeserializeTreeView(Form1.TreeView1, strXMLFileName) = False Then
             Return False
-        ElseIf Form1.FuncCheckTreeViewNodeCorrect(Form1.TreeView1.TopNode) = False Then
+        ElseIf Form1.FuncCheckTreeViewNodeCorrect(Form1.TreeView1.Nodes(0)) = False Then
             Return False
         End If
 
@@ -969,7 +972,7 @@ Module Module5
         ' Works on a clone: the tree is cleared, menus are fixed on the detached copy, then a
         ' further clone is added. Node references taken before this call, such as ndBookMarkList,
         ' no longer point into the displayed tree afterwards.
-        ndTmp = Form1.TreeView1.TopNode.Clone
+        ndTmp = Form1.TreeView1.Nodes(0).Clone
         Form1.TreeView1.Nodes.Clear()
         FuncTreeViewCheck(ndTmp)
         Form1.TreeView1.Nodes.Add(ndTmp.Clone)
@@ -989,6 +992,7 @@ Module Module5
                     If treeNd.Nodes(intCount).Tag.ToString = tag Then
                         ndBookMarkList.Nodes.Clear()
                         ndBookMarkList = treeNd.Nodes(intCount)
+                        Return True
                     End If
                 End If
                 Continue For
@@ -1000,10 +1004,12 @@ Module Module5
                         Return True
                     End If
                 End If
-                FuncSearchFavoriteButtonTargetList2(treeNd.Nodes(intCount), tag)
+                If FuncSearchFavoriteButtonTargetList2(treeNd.Nodes(intCount), tag) = True Then
+                    Return True
+                End If
             End If
         Next
-        Return True
+        Return False
     End Function
 
     ''' <summary>
@@ -1034,7 +1040,7 @@ Module Module5
                 End If
             End If
         Next
-        Return True
+        Return False
     End Function
 
     ''' <summary>
@@ -1167,9 +1173,9 @@ Module Module5
             End If
         End If
 
-        ' Nothing or a missing Parent covers both the initial placeholder and a target that was
-        ' removed from the tree.
-        If ndBookMarkList Is Nothing OrElse ndBookMarkList.Parent Is Nothing Then
+        ' Nothing or a missing TreeView covers both the initial placeholder and a target that was
+        ' removed from the tree, alone or inside a removed list.
+        If ndBookMarkList Is Nothing OrElse ndBookMarkList.TreeView Is Nothing Then
             Dim reply As DialogResult
             reply = MessageBox.Show("お気に入りの保存先リストが指定されていません" & vbCrLf &
                                     "一番上のリストを保存先に指定していいですか？", "確認", MessageBoxButtons.YesNo)

@@ -66,8 +66,9 @@ Module Module6
                             tmpFileInfo.fileSize = arrStrData(4)
                             tmpFileInfo.ext = arrStrData(5)
                             Try
-                                Dim fs As System.IO.FileStream = System.IO.File.OpenRead(arrStrData(0))
-                                tmpFileInfo.img = Image.FromStream(fs, False, False)
+                                Using fs As System.IO.FileStream = System.IO.File.OpenRead(arrStrData(0))
+                                    tmpFileInfo.img = Image.FromStream(fs, False, False)
+                                End Using
                             Catch ex As Exception
                                 '開けないファイルは完全スキップ
                                 dataLine = reader.ReadLine
@@ -111,7 +112,7 @@ Module Module6
             If htImgsInText.Contains(imgFullPath) = True Then
                 tmpStFileInfoInFolder = htImgsInText(imgFullPath)
                 tmpStFileInfoInText = htImgsInText(imgFullPath)
-                tmpStFileInfoInFolder.img = tmpStFileInfoInText.img
+                tmpStFileInfoInFolder.img = htImgsInFolder(imgFullPath)
                 ' htImgs is keyed by the original full path, the same key the worker checks before
                 ' making a thumbnail, so listed pictures are not made again.
                 htImgs.Add(tmpStFileInfoInFolder.fileFullPath, tmpStFileInfoInFolder)
@@ -156,10 +157,11 @@ Module Module6
                     ' different folders apart.
                     tmpFileInfo.intRnd = Int((lMax - lMin + 1) * Rnd()) + lMin
                     tmpFileInfo.fileNameEdited = tmpFileInfo.intRnd.ToString & tmpFileInfo.fileName
-                    tmpFileInfo.fileSize = tmpFi.Length
+                    tmpFileInfo.fileSize = If(tmpFi.Exists, tmpFi.Length, 0)
                     tmpFileInfo.ext = System.IO.Path.GetExtension(tmpFileInfo.fileName)
                     htImgs.Add(tmpPath, tmpFileInfo)
                     tmpImgCache.Save(Application.StartupPath & "\cache\" & tmpFileInfo.fileNameEdited)
+                    tmpImgCache.Dispose()
 
                 End If
             End While
@@ -183,7 +185,9 @@ Module Module6
     Function createThumbnailForCache(image As Image, w As Integer, h As Integer) As Image
         Dim thumbnail As New Bitmap(w, h)
         Dim g As Graphics = Graphics.FromImage(thumbnail)
-        g.FillRectangle(New SolidBrush(colorThumbnaiMargin), 0, 0, w, h)
+        Using sb As New SolidBrush(colorThumbnaiMargin)
+            g.FillRectangle(sb, 0, 0, w, h)
+        End Using
 
         ' For a 400x200 picture into 100x80: ratioH 0.25, ratioV 0.4, ratio 0.25, drawn at 100x50
         ' with offsets 0 and 15; the aspect ratio is kept and the margin color fills the rest.

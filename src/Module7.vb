@@ -144,6 +144,7 @@ Module Module7
             Form1.PictureBox1.Image = DirectCast(imgError.Clone(), Image)
 
         Catch
+            If Form1.Timer2.Enabled = False Then MessageBox.Show("ファイルを開けません", "確認", MessageBoxButtons.OK)
             Return False
         End Try
 
@@ -462,7 +463,7 @@ Module Module7
 
             ' RotateFlip changes the Image object in place, which the PictureBox does not detect,
             ' so Refresh is needed to redraw.
-            Form1.PictureBox1.Image.RotateFlip(RotateFlipType.Rotate90FlipNone)
+            Form1.PictureBox1.Image?.RotateFlip(RotateFlipType.Rotate90FlipNone)
 
             Form1.PictureBox1.Refresh()
         End If
@@ -577,6 +578,7 @@ Module Module7
             ' With no parent, the node goes under the first child of the first root.
             If ndBookMarkList.Parent Is Nothing Then
                 Form1.TreeView1.Nodes(0).Nodes(0).Nodes.Add(tn)
+                flagBookMarkChange = True
             Else
                 ndBookMarkList.Nodes.Add(tn)
                 flagBookMarkChange = True
@@ -621,8 +623,11 @@ Module Module7
             ' as its background. The rectangle must lie inside the panel bitmap, or Clone throws.
             Dim rectCaptureControl2 As New Rectangle(fm1.PictureBox2.Left, 0, fm1.PictureBox2.Width, fm1.PictureBox2.Height)
             Dim bmp2 As Bitmap = bmp.Clone(rectCaptureControl2, bmp.PixelFormat)
+            bmp.Dispose()
 
+            Dim imgOld As Image = fm1.PictureBox2.BackgroundImage
             fm1.PictureBox2.BackgroundImage = bmp2
+            If imgOld IsNot Nothing Then imgOld.Dispose()
             fm1.PictureBox2.Refresh()
 
             Return True

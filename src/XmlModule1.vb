@@ -327,7 +327,7 @@ Public Class ClassSetAttributeAndContent
                         listErrMessage.Add("タグ名「" & strTagName & "」の属性「" & strAttributeName & "」の設定値が0以上の数値ではありません")
                         flagContentsError = True
                     End If
-                    Return False
+                    Return intTmp >= 0
                 Else
                     listErrMessage.Add("タグ名「" & strTagName & "」の属性「" & strAttributeName & "」の設定値はInteger型ではありません")
                     flagContentsError = True
@@ -358,7 +358,7 @@ Public Class ClassSetAttributeAndContent
                     Return False
                 End If
             End If
-            Return False
+            Return True
         End If
     End Function
 
@@ -379,19 +379,18 @@ Public Class ClassSetAttributeAndContent
     End Function
 
     ''' <summary>
-    ''' Char.IsLetterOrDigit covers all of Unicode, so full-width letters, kana and kanji also
-    ''' return False. Only text made of symbols, punctuation and spaces passes, and an empty string
-    ''' passes.
+    ''' A character that takes one byte in Shift_JIS (ASCII or half-width kana) makes it return
+    ''' False, so only full-width text passes, and an empty string passes.
     ''' </summary>
     Public Function FuncCheckZENKAKU(ByVal target As String) As Boolean
         Console.WriteLine(System.Text.Encoding.UTF8.EncodingName)
-        Dim enc As System.Text.Encoding = System.Text.Encoding.Unicode
+        Dim enc As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
         Console.WriteLine(enc.EncodingName)
         Console.WriteLine(System.Text.Encoding.ASCII.EncodingName)
 
         Dim length = enc.GetByteCount(target)
         For i = 0 To target.Length - 1
-            If (Char.IsLetterOrDigit(target(i))) Then
+            If enc.GetByteCount(target(i).ToString()) < 2 Then
                 Return False
             End If
         Next i

@@ -18,8 +18,6 @@ Public Class FavouriteFilesTests
     ''' <summary>A new list holding a picture, a folder and a sub-list with a picture, all with Japanese names.</summary>
     Private Sub JapaneseTree()
         Start()
-        ' The program takes TopNode, the first node shown, for the root: the tree is scrolled to it.
-        Ui(Sub() Main.TreeView1.TopNode = Main.TreeView1.Nodes(0))
         AnswerAll(Sub() Main.お気に入りリストを新規作成するToolStripMenuItem.PerformClick(), DialogResult.Yes)
         Ui(Sub()
                Dim list As TreeNode = ndBookMarkList
@@ -55,9 +53,23 @@ Public Class FavouriteFilesTests
         Assert.Contains("追加", File.ReadAllText(xml))
     End Sub
 
+    ''' <summary>Scrolls the shown tree down to the last of many pictures in the target list, so that its first shown node is not the root.</summary>
+    Private Sub ScrollDown()
+        Ui(Sub()
+               Main.CheckBox1.Checked = True
+               For i As Integer = 0 To 59
+                   ndBookMarkList.Nodes.Add("p" & i).ImageIndex = 1
+               Next
+               ndBookMarkList.Expand()
+               Main.TreeView1.TopNode = ndBookMarkList.LastNode
+           End Sub)
+        Assert.NotSame(Ui(Function() Main.TreeView1.Nodes(0)), Ui(Function() Main.TreeView1.TopNode))
+    End Sub
+
     <Fact>
-    Public Sub ADamagedFileIsRefusedAndTheTreeIsKept()
+    Public Sub ADamagedFileIsRefusedAndTheTreeIsKeptAndNewMakesOneListWithTheTreeScrolled()
         JapaneseTree()
+        ScrollDown()
         Dim before As String = Dump()
         File.WriteAllText(xml, "<TreeView><node text=""お気に入り""")
         Try
@@ -68,6 +80,11 @@ Public Class FavouriteFilesTests
         Finally
             File.Delete(xml)
         End Try
+        ScrollDown()
+        AnswerAll(Sub() Main.お気に入りリストを新規作成するToolStripMenuItem.PerformClick(), DialogResult.Yes)
+        Assert.Equal(1, Ui(Function() Main.TreeView1.Nodes(0).Nodes.Count))
+        Assert.Same(Ui(Function() Main.TreeView1.Nodes(0).Nodes(0)), Ui(Function() ndBookMarkList))
+        Assert.Empty(Ui(Function() ndBookMarkList.Nodes.Cast(Of TreeNode).ToArray()))
     End Sub
 
     <Fact>

@@ -3,8 +3,6 @@ Public Class FavouritesTests
     Private Function NewListAndPictures() As String()
         Start()
         Ui(Sub() Main.CheckBox2.Checked = False)
-        ' The program takes TopNode, the first node shown, for the root: the tree is scrolled to it.
-        Ui(Sub() Main.TreeView1.TopNode = Main.TreeView1.Nodes(0))
         AnswerAll(Sub() Main.お気に入りリストを新規作成するToolStripMenuItem.PerformClick(), DialogResult.Yes)
         Dim dir As String = MakeFolder("p0.png", "p1.png", "p2.png")
         Directory.CreateDirectory(Path.Combine(dir, "sub"))
@@ -121,6 +119,32 @@ Public Class FavouritesTests
         Menu(list2, "お気に入りボタンの保存先に指定する")
         Assert.Same(list2, Target())
         Assert.Equal(Ui(Function() list2.Name), Ui(Function() Main.TreeView1.Nodes(0).Tag))
+
+        ' The only child of a list, picture or folder, moves to the bottom and stays.
+        Menu(n(0), "一番下に移動する")
+        Assert.Equal("n0", texts(list2))
+        ' A list cut and pasted into its own sub-list stays where it was.
+        Dim inner As TreeNode = Ui(Function() list2.Nodes.Add("l3"))
+        Ui(Sub()
+               inner.ImageIndex = 3 : inner.ContextMenuStrip = ctMenuStrip_f1_3
+           End Sub)
+        Menu(list2, "切り取り")
+        Assert.Empty(AnswerAll(Sub() Menu(inner, "貼り付け")))
+        Assert.Same(list2, Ui(Function() inner.Parent))
+        Assert.Same(Ui(Function() Main.TreeView1.Nodes(0)), Ui(Function() list2.Parent))
+        Dim folder As TreeNode = Ui(Function() inner.Nodes.Add("f"))
+        Ui(Sub()
+               folder.ImageIndex = 2 : folder.ContextMenuStrip = ctMenuStrip_f1_2
+           End Sub)
+        Menu(folder, "一番下に移動する")
+        Assert.Equal("f", texts(inner))
+        ' With the list holding the target deleted, adding a favourite asks for a new target.
+        Menu(inner, "お気に入りボタンの保存先に指定する")
+        Menu(list2, "削除")
+        Ui(Sub() Main.ListView3.Items(0).Selected = True)
+        Dim msgs As List(Of String) = AnswerAll(Sub() ctMenuStrip_f1_tw3.Items(0).PerformClick(), DialogResult.Yes)
+        Assert.Contains(msgs, Function(m) m.Contains("保存先リストが指定されていません"))
+        Assert.Same(list, Target())
     End Sub
 
     <Fact>

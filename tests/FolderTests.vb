@@ -10,6 +10,11 @@ Public Class FolderTests
         Assert.Equal(dir, Ui(Function() Main.DirListBox1.DirList(-1)))
         Assert.Equal(Path.GetDirectoryName(dir), Ui(Function() Main.DirListBox1.DirList(-2)))
         Assert.Equal(Path.Combine(dir, "sub"), Ui(Function() Main.DirListBox1.DirList(0)))
+        ' A right click below the last row, with a row selected, changes nothing.
+        Dim below As Integer = Ui(Function() Main.DirListBox1.ClientSize.Height - 3)
+        Assert.Equal(-1, Ui(Function() Main.DirListBox1.IndexFromPoint(5, below)))
+        Fire(Main.DirListBox1, "OnMouseDown", Mouse(MouseButtons.Right, 5, below))
+        Assert.Equal(dir, Ui(Function() Main.DirListBox1.Path))
 
         Assert.True(Ui(Function()
                            Try

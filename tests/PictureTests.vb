@@ -172,7 +172,13 @@ Public Class PictureTests
 
     <Fact>
     Public Sub TheInnerToolbarAndKeysZoomRotateAndAddTheFavourite()
+        ' A new window, with no picture shown in it yet.
+        Start()
+        Quit()
         Dim files As String() = ThreePictures()
+        ' The rotate zone pressed before any picture is shown does nothing.
+        Assert.Null(Ui(Function() Main.PictureBox1.Image))
+        Fire(Main.PictureBox2, "OnMouseDown", Mouse(MouseButtons.Left, 140))
         Ui(Sub() Main.CheckBox2.Checked = True)
         DoubleClickRow(2)
         Dim w0 As Integer = Ui(Function() Main.PictureBox1.Width)
@@ -224,5 +230,10 @@ Public Class PictureTests
         Fire(Main.PictureBox1, "OnMouseMove", Mouse(MouseButtons.Left))
         Fire(Main.PictureBox1, "OnMouseUp", Mouse(MouseButtons.Left))
         Assert.Equal(New Point(at.X + 30, at.Y + 20), Ui(Function() Main.PictureBox1.Location))
+        ' Moved so that the wide picture's top is just below the pane, it is pulled back in.
+        Dim paneHeight As Integer = Ui(Function() Main.SplitContainer4.Panel2.Height)
+        Ui(Sub() Main.PictureBox1.Top = paneHeight - 5 - ImageRectangleFromSizeMode(Main.PictureBox1).Y)
+        Fire(Main.PictureBox1, "OnLocationChanged", EventArgs.Empty)
+        Assert.True(Ui(Function() Main.PictureBox1.Top + ImageRectangleFromSizeMode(Main.PictureBox1).Y) < paneHeight - 5)
     End Sub
 End Class

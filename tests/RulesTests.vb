@@ -37,7 +37,6 @@ Public Class RulesTests
     <Fact>
     Public Sub PastedListsNestAtMostThreeLevels()
         Start()
-        Ui(Sub() Main.TreeView1.TopNode = Main.TreeView1.Nodes(0))
         AnswerAll(Sub() Main.お気に入りリストを新規作成するToolStripMenuItem.PerformClick(), DialogResult.Yes)
         Dim level1 As TreeNode = Ui(Function() ndBookMarkList)
         Dim copyInto As Func(Of TreeNode, List(Of String)) = Function(target) AnswerAll(Sub()

@@ -13,6 +13,8 @@ Public Class SettingsTests
         Ui(Sub() f.TextBox1.Text = "10")
         Assert.Equal({"長押時の次の画像への間隔は20から5000の範囲の数値を入力してください"}, AnswerAll(Sub() f.Button1.PerformClick()))
         Assert.True(Ui(Function() f.Visible))
+        Ui(Sub() f.TextBox1.Text = "1.5")
+        Assert.Equal({"長押時の次の画像への間隔は20から5000の範囲の数値を入力してください"}, AnswerAll(Sub() f.Button1.PerformClick()))
         Ui(Sub()
                f.TextBox1.Text = "300"
                f.TextBox8.Text = "1500"
@@ -43,6 +45,7 @@ Public Class SettingsTests
         Ui(Sub() f.Button7.PerformClick())
         Assert.True(WaitFor(Function() Not f.Visible))
         Assert.Equal(before, Ui(Function() appSettings.intThumbnailWidth))
+        Assert.False(Ui(Function() flagForm3Open))
     End Sub
 
     <Fact>
