@@ -85,6 +85,8 @@ Public Class FavouriteFilesTests
         Assert.Equal(1, Ui(Function() Main.TreeView1.Nodes(0).Nodes.Count))
         Assert.Same(Ui(Function() Main.TreeView1.Nodes(0).Nodes(0)), Ui(Function() ndBookMarkList))
         Assert.Empty(Ui(Function() ndBookMarkList.Nodes.Cast(Of TreeNode).ToArray()))
+        ' Leaves a favourites file, as a start needs one, for the tests that follow.
+        Ui(Sub() Main.お気に入りリストを保存するToolStripMenuItem.PerformClick())
     End Sub
 
     <Fact>
