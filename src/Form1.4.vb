@@ -658,9 +658,7 @@ Partial Public Class Form1
                     ' above the panel, centred. For example, a panel 800 wide and a box 100 wide
                     ' give Left 350.
                     PictureBox2.Top = -40
-                    Dim imgOld As Image = PictureBox2.Image
-                    PictureBox2.Image = DirectCast(imgBookmark2.Clone(), Image)
-                    If imgOld IsNot Nothing Then imgOld.Dispose()
+                    FuncReplacePictureBox2Image(DirectCast(imgBookmark2.Clone(), Image))
                     PictureBox2.Left = CInt(SplitContainer4.Panel2.Width / 2 - PictureBox2.Width / 2)
                 End If
             End If
