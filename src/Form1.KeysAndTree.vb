@@ -140,12 +140,12 @@ Partial Public Class Form1
             zoomNum = CInt((PictureBox1.Height / 100) * 2)
             ' Growing stops at 16500 by 18500, and shrinking below stops at 150 on either side.
             If PictureBox1.Height < 16500 And PictureBox1.Width < 18500 Then
-                Func1()
+                FuncZoomIn()
             End If
         ElseIf e.KeyCode = Keys.Down Then
             zoomNum = CInt((PictureBox1.Height / 100) * 2)
             If PictureBox1.Height > 150 And PictureBox1.Width > 150 Then
-                Func2()
+                FuncZoomOut()
             End If
         End If
 

@@ -462,7 +462,7 @@ Partial Public Class Form1
 
 #Region "Form1 マウスクリックイベント1"
 
-    Public Sub Func1b(ByRef pt As Point)
+    Public Sub FuncZoomInAtPoint(ByRef pt As Point)
         Dim imageRect As Rectangle
         imageRect = ImageRectangleFromSizeMode(PictureBox1)
         ' Refuse to zoom when the enlarged image would pass the maximum, so repeated clicks stop
@@ -551,7 +551,7 @@ Partial Public Class Form1
 
 #Region "Form1 マウスクリックイベント2"
 
-    Public Sub Func2b(ByRef pt As Point)
+    Public Sub FuncZoomOutAtPoint(ByRef pt As Point)
         Dim imageRect As Rectangle
         imageRect = ImageRectangleFromSizeMode(PictureBox1)
         ' Refuse to zoom out below the minimum size; the box is left untouched in that case.

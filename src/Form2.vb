@@ -336,19 +336,19 @@ CleanUp:
 		Dim ptPictureBoxPt As Point = New Point(e.X, e.Y)
 		If (Me.WindowState = FormWindowState.Maximized) Then
 			If 0 < e.Delta Then
-				Me.Func1b(ptPictureBoxPt)
+				Me.FuncZoomInAtPoint(ptPictureBoxPt)
 			ElseIf 0 > e.Delta Then
-				Me.Func2b(ptPictureBoxPt)
+				Me.FuncZoomOutAtPoint(ptPictureBoxPt)
 			End If
 		Else
-			' In the normal window a notch zooms only if flagZoomIn was already True. Func1b
+			' In the normal window a notch zooms only if flagZoomIn was already True. FuncZoomInAtPoint
 			' clears the flag and the next line re-arms it, so only a notch that arrives after
 			' something else cleared the flag is swallowed. In full screen every notch zooms.
 			If 0 < e.Delta Then
-				If flagZoomIn Then Me.Func1b(ptPictureBoxPt)
+				If flagZoomIn Then Me.FuncZoomInAtPoint(ptPictureBoxPt)
 				flagZoomIn = True
 			ElseIf 0 > e.Delta Then
-				If flagZoomOut Then Me.Func2b(ptPictureBoxPt)
+				If flagZoomOut Then Me.FuncZoomOutAtPoint(ptPictureBoxPt)
 				flagZoomOut = True
 			End If
 		End If
@@ -457,7 +457,7 @@ CleanUp:
 		End If
 	End Sub
 
-	Public Sub Func1()
+	Public Sub FuncZoomIn()
 		Dim rectImageRectangleFromSizeMode As Rectangle															'PictureBox1画像の座標サイズ変数
 		rectImageRectangleFromSizeMode = ImageRectangleFromSizeMode(PictureBox1)										'PictureBox1画像の座標サイズを取得
 		' The limit is tested on the drawn image size after one more step, not on the box size.
@@ -478,7 +478,7 @@ CleanUp:
 		End If
 	End Sub
 
-	Public Sub Func1b(ByRef pt As Point)
+	Public Sub FuncZoomInAtPoint(ByRef pt As Point)
 		Dim ptPictureBoxPt As Point = pt
 		Dim intScreenHeight As Integer = Screen.PrimaryScreen.Bounds.Height				'画面(モニタ)の縦幅を取得
 		Dim intScreenWidth As Integer = Screen.PrimaryScreen.Bounds.Width				'画面(モニタ)の横幅を取得
@@ -535,7 +535,7 @@ CleanUp:
 		End If
 	End Function
 
-	Public Sub Func2()
+	Public Sub FuncZoomOut()
 		Dim rectImageRectangleFromSizeMode As Rectangle															'PictureBox1画像の座標サイズ変数
 		rectImageRectangleFromSizeMode = ImageRectangleFromSizeMode(PictureBox1)										'PictureBox1画像の座標サイズを取得
 		' Zooming out stops when one more step would bring the drawn image below the minimum in
@@ -554,7 +554,7 @@ CleanUp:
 		End If
 	End Sub
 
-	Public Sub Func2b(ByRef pt As Point)
+	Public Sub FuncZoomOutAtPoint(ByRef pt As Point)
 		Dim ptPictureBoxPt As Point = pt
 		Dim rectImageRectangleFromSizeMode As Rectangle															'PictureBox1画像の座標サイズ変数
 		rectImageRectangleFromSizeMode = ImageRectangleFromSizeMode(PictureBox1)										'PictureBox1画像の座標サイズを取得
@@ -867,9 +867,9 @@ CleanUp:
 					flagFuncNextImage = False
 				End If
 			ElseIf e.KeyCode = Keys.Up Then
-				Func1()
+				FuncZoomIn()
 			ElseIf e.KeyCode = Keys.Down Then
-				Func2()
+				FuncZoomOut()
 			ElseIf e.KeyCode = Keys.Space Then				'Spaceキー押下の場合
 				FuncFullScreen(PictureBox1.Height, PictureBox1.Width)
 			ElseIf e.KeyCode = Keys.B Then										'[B]キー押下の場合、[return]でもよいが。
@@ -902,9 +902,9 @@ CleanUp:
 					flagFuncNextImage = False
 				End If
 			ElseIf e.KeyCode = Keys.Up Then
-				Func1()
+				FuncZoomIn()
 			ElseIf e.KeyCode = Keys.Down Then
-				Func2()
+				FuncZoomOut()
 			ElseIf e.KeyCode = Keys.B Then										'[B]キー押下の場合、[return]でもよいが。
 				If (diffrence.TotalMilliseconds = 0 OrElse diffrence.TotalMilliseconds > 400) Then		'400ミリ秒以内の連続入力を無視する(デバウンス処理)
 					f2.FuncAddNodeToTreeView()
@@ -1045,13 +1045,13 @@ CleanUp:
 	End Sub
 
 	Public Sub PictureBox2_MouseClick_On_PlusMark()
-		f2.Func1()
-		' Func1 clears flagZoomIn, and setting it back to True lets the next wheel notch zoom.
+		f2.FuncZoomIn()
+		' FuncZoomIn clears flagZoomIn, and setting it back to True lets the next wheel notch zoom.
 		flagZoomIn = True
 	End Sub
 
 	Public Sub PictureBox2_MouseClick_On_MainusMark()
-		f2.Func2()
+		f2.FuncZoomOut()
 		flagZoomOut = True
 	End Sub
 

@@ -278,7 +278,7 @@ Module Module7
     '------------------------------------------------------------------
     Public Sub PictureBox1_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs)
     End Sub
-    Public Sub Func1()
+    Public Sub FuncZoomIn()
         Dim rect As Rectangle = ImageRectangleFromSizeMode(Form1.PictureBox1)
         ' If either side of the drawn image would pass the maximum, nothing changes. Example:
         ' height 400, zoomAmount 1.25 gives 500, and Top moves up 50 so the centre stays put.
@@ -298,12 +298,12 @@ Module Module7
     End Sub
 
 
-    Public Sub Func2()
+    Public Sub FuncZoomOut()
 
 
         Dim rect As Rectangle = ImageRectangleFromSizeMode(Form1.PictureBox1)
 
-        ' Mirror of Func1. Example: 500 / 1.25 = 400, and Top moves down 50.
+        ' Mirror of FuncZoomIn. Example: 500 / 1.25 = 400, and Top moves down 50.
         If rect.Height / appSettings.zoomAmount < intMinPictureBoxHeight Then Exit Sub
         If rect.Width / appSettings.zoomAmount < intMinPictureBoxWidth Then Exit Sub
 

@@ -520,7 +520,7 @@ Module XMLModule1
 
 
     ''' <summary>
-    ''' Func0 appends to arrayCs and listStrRichTextBox without clearing them, so entries carry over
+    ''' FuncParseTags appends to arrayCs and listStrRichTextBox without clearing them, so entries carry over
     ''' between calls.
     ''' </summary>
     Public arrayCs As New ArrayList
@@ -673,7 +673,7 @@ Module XMLModule1
     ''' <summary>
     ''' Returns True only if no errors were counted and every tag pairs up.
     ''' </summary>
-    Public Function Func0(text As String, index As Integer) As Boolean
+    Public Function FuncParseTags(text As String, index As Integer) As Boolean
         Dim text2 As String = text
         Dim tag As New ClassTag
         ' CR and LF are removed so a tag split over lines is read as one.
