@@ -1,8 +1,8 @@
 ''' <summary>Values of flagSortPettern (ComboBox2's index) that the sort code names.</summary>
 Public Enum FileSortPettern
     sortNone = 0
-    sortCreateTimeZtoA = 2
-    sortFileDateZtoA = 4
+    sortShortFirstReversed = 2
+    sortCodeOrderReversed = 4
 End Enum
 
 ''' <summary>ListView3's columns in the order FuncBeginDrawListView3Item builds them.</summary>

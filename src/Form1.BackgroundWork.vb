@@ -134,10 +134,10 @@ Partial Public Class Form1
 
         ' Pattern 0 keeps the directory order. Any other value sorts by FileListClass's own
         ' comparison. Patterns 2 and 4 then reverse that order.
-        If flagSortPettern <> 0 Then
+        If flagSortPettern <> FileSortPettern.sortNone Then
             fileListArrayList.Sort()
         End If
-        If flagSortPettern = 2 Or flagSortPettern = 4 Then
+        If flagSortPettern = FileSortPettern.sortShortFirstReversed Or flagSortPettern = FileSortPettern.sortCodeOrderReversed Then
             FuncReverseFileListArrayList(fileListArrayList)
         End If
 

@@ -985,9 +985,9 @@ Module Module1
             fileListArrayList.Sort()
         End If
 
-        ' The Z-to-A patterns reuse the ascending sort and then reverse it.
-        If flagSortPettern = FileSortPettern.sortCreateTimeZtoA Or
-           flagSortPettern = FileSortPettern.sortFileDateZtoA Then
+        ' The reversed patterns reuse the ascending sort and then reverse it.
+        If flagSortPettern = FileSortPettern.sortShortFirstReversed Or
+           flagSortPettern = FileSortPettern.sortCodeOrderReversed Then
             FuncReverseFileListArrayList(fileListArrayList)
         End If
 
