@@ -477,8 +477,8 @@ Partial Public Class Form1
             Dim picLeft As Integer
             Dim picWidth As Integer
             Dim picHeight As Integer
-            Dim orchack1 As Integer
-            Dim orchack2 As Integer
+            Dim rollBackX As Integer
+            Dim rollBackY As Integer
             Dim rectBeforeHeight As Integer
             Dim rectBeforeWidth As Integer
             Dim rectTop As Integer
@@ -507,16 +507,16 @@ Partial Public Class Form1
             rectAfterHeight = imageRect.Height
             ' Only the part of the growth that lies left of (or above) the clicked point moves the
             ' picture; the rest extends to the right and below.
-            orchack1 = (rectAfterWidth - rectBeforeWidth) * xRatio
-            orchack2 = (rectAfterHeight - rectBeforeHeight) * yRatio
+            rollBackX = (rectAfterWidth - rectBeforeWidth) * xRatio
+            rollBackY = (rectAfterHeight - rectBeforeHeight) * yRatio
 
 
             ' Shift left by the image's growth left of the click, plus the change in the gap
             ' between box and image, so the clicked pixel stays under the cursor. Example: a 400
-            ' px wide image clicked at xRatio 0.25 with zoomAmount 1.1 grows to 440, so orchack1
+            ' px wide image clicked at xRatio 0.25 with zoomAmount 1.1 grows to 440, so rollBackX
             ' is 10 and the box moves 10 px left.
-            PictureBox1.Left -= orchack1 + ((PictureBox1.Width - imageRect.Width) / 2 - (picWidth - rectBeforeWidth) / 2)
-            PictureBox1.Top -= orchack2 + ((PictureBox1.Height - imageRect.Height) / 2 - (picHeight - rectBeforeHeight) / 2)
+            PictureBox1.Left -= rollBackX + ((PictureBox1.Width - imageRect.Width) / 2 - (picWidth - rectBeforeWidth) / 2)
+            PictureBox1.Top -= rollBackY + ((PictureBox1.Height - imageRect.Height) / 2 - (picHeight - rectBeforeHeight) / 2)
 
             PictureBox1.Refresh()
             flagZoomIn = False
@@ -565,8 +565,8 @@ Partial Public Class Form1
             Dim picLeft As Integer
             Dim picWidth As Integer
             Dim picHeight As Integer
-            Dim orchack1 As Integer
-            Dim orchack2 As Integer
+            Dim rollBackX As Integer
+            Dim rollBackY As Integer
             Dim rectBeforeHeight As Integer
             Dim rectBeforeWidth As Integer
             Dim rectTop As Integer
@@ -591,13 +591,13 @@ Partial Public Class Form1
 
             rectAfterWidth = imageRect.Width
             rectAfterHeight = imageRect.Height
-            orchack1 = (rectBeforeWidth - rectAfterWidth) * xRatio
-            orchack2 = (rectBeforeHeight - rectAfterHeight) * yRatio
+            rollBackX = (rectBeforeWidth - rectAfterWidth) * xRatio
+            rollBackY = (rectBeforeHeight - rectAfterHeight) * yRatio
 
             ' Inverse of the zoom-in shift: the box moves right by the shrink left of the click,
             ' corrected for the changed centring gap.
-            PictureBox1.Left += orchack1 + (picWidth - rectBeforeWidth) / 2 - (PictureBox1.Width - imageRect.Width) / 2
-            PictureBox1.Top += orchack2 + (picHeight - rectBeforeHeight) / 2 - (PictureBox1.Height - imageRect.Height) / 2
+            PictureBox1.Left += rollBackX + (picWidth - rectBeforeWidth) / 2 - (PictureBox1.Width - imageRect.Width) / 2
+            PictureBox1.Top += rollBackY + (picHeight - rectBeforeHeight) / 2 - (PictureBox1.Height - imageRect.Height) / 2
 
             PictureBox1.Refresh()
             flagZoomOut = False

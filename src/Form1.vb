@@ -320,7 +320,7 @@ Partial Public Class Form1
         Dim fbd As New FolderBrowserDialog
         fbd.Description = "フォルダを指定してください。"
         fbd.RootFolder = System.Environment.SpecialFolder.MyComputer
-        Dim DesktopPass As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory)
+        Dim DesktopPath As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory)
         fbd.ShowNewFolderButton = True
 
         If fbd.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then

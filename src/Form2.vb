@@ -38,19 +38,19 @@ Public Class Form2
 	Public Shared Function ImageRectangleFromSizeMode(ByVal pbox As PictureBox) As Rectangle
 		' Returns the rectangle where the image is actually drawn, in the PictureBox's client
 		' coordinates. With no image it returns the padded client rectangle.
-		Dim ci0 As Rectangle = DeflateRect(pbox.ClientRectangle, pbox.Padding)
+		Dim rect As Rectangle = DeflateRect(pbox.ClientRectangle, pbox.Padding)
 		If pbox.Image Is Nothing Then GoTo CleanUp
 		Select Case pbox.SizeMode
 
 			Case PictureBoxSizeMode.Normal, PictureBoxSizeMode.AutoSize
-				ci0.Size = pbox.Image.Size
+				rect.Size = pbox.Image.Size
 
 			Case PictureBoxSizeMode.CenterImage
 				' The offset goes negative when the image is larger than the box, so the rectangle
 				' can start outside the client area.
-				ci0.X += (ci0.Width - pbox.Image.Width) / 2
-				ci0.Y += (ci0.Height - pbox.Image.Height) / 2
-				ci0.Size = pbox.Image.Size
+				rect.X += (rect.Width - pbox.Image.Width) / 2
+				rect.Y += (rect.Height - pbox.Image.Height) / 2
+				rect.Size = pbox.Image.Size
 
 			Case PictureBoxSizeMode.Zoom
 				Dim imageSize As Size = pbox.Image.Size
@@ -67,14 +67,14 @@ Public Class Form2
 				Else
 					flagMargin = False
 				End If
-				ci0.Width = CInt(imageSize.Width * ratio)
-				ci0.Height = CInt(imageSize.Height * ratio)
-				ci0.X = CInt((pbox.ClientRectangle.Width - ci0.Width) / 2)
-				ci0.Y = CInt((pbox.ClientRectangle.Height - ci0.Height) / 2)
+				rect.Width = CInt(imageSize.Width * ratio)
+				rect.Height = CInt(imageSize.Height * ratio)
+				rect.X = CInt((pbox.ClientRectangle.Width - rect.Width) / 2)
+				rect.Y = CInt((pbox.ClientRectangle.Height - rect.Height) / 2)
 
 		End Select
 CleanUp:
-		Return ci0
+		Return rect
 	End Function
 
 	''' <summary>

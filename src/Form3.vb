@@ -396,36 +396,36 @@ Public Class Form3
         TextBox3.Text = appSettings.intTimeToLongPush
 
         '16進数変換で色を設定する
-        Dim sirp As Drawing.Color
-        sirp = colorListView1And2BackColor
+        Dim colorTemp As Drawing.Color
+        colorTemp = colorListView1And2BackColor
         ' Alpha is dropped and the digits are upper-case. For example, R=0, G=128, B=255 gives
         ' "#0080FF", seven characters, which passes the length check.
-        strForm3TextBox9 = String.Format("#{0:X2}{1:X2}{2:X2}", sirp.R, sirp.G, sirp.B)
+        strForm3TextBox9 = String.Format("#{0:X2}{1:X2}{2:X2}", colorTemp.R, colorTemp.G, colorTemp.B)
         TextBox9.Text = strForm3TextBox9
 
         '16進数変換で色を設定する
-        sirp = colorThumbnaiMargin
-        strForm3TextBox10 = String.Format("#{0:X2}{1:X2}{2:X2}", sirp.R, sirp.G, sirp.B)
+        colorTemp = colorThumbnaiMargin
+        strForm3TextBox10 = String.Format("#{0:X2}{1:X2}{2:X2}", colorTemp.R, colorTemp.G, colorTemp.B)
         TextBox10.Text = strForm3TextBox10
 
         '16進数変換で色を設定する
-        sirp = colorThumbnaiSelectedBorderColor
-        strForm3TextBox11 = String.Format("#{0:X2}{1:X2}{2:X2}", sirp.R, sirp.G, sirp.B)
+        colorTemp = colorThumbnaiSelectedBorderColor
+        strForm3TextBox11 = String.Format("#{0:X2}{1:X2}{2:X2}", colorTemp.R, colorTemp.G, colorTemp.B)
         TextBox11.Text = strForm3TextBox11
 
         '16進数変換で色を設定する
-        sirp = colorPictureBoxAndForm2BackColor
-        strForm3TextBox12 = String.Format("#{0:X2}{1:X2}{2:X2}", sirp.R, sirp.G, sirp.B)
+        colorTemp = colorPictureBoxAndForm2BackColor
+        strForm3TextBox12 = String.Format("#{0:X2}{1:X2}{2:X2}", colorTemp.R, colorTemp.G, colorTemp.B)
         TextBox12.Text = strForm3TextBox12
 
         '16進数変換で色を設定する
-        sirp = colorThumbnailVirtualSelectedFontColor
-        strForm3TextBox2 = String.Format("#{0:X2}{1:X2}{2:X2}", sirp.R, sirp.G, sirp.B)
+        colorTemp = colorThumbnailVirtualSelectedFontColor
+        strForm3TextBox2 = String.Format("#{0:X2}{1:X2}{2:X2}", colorTemp.R, colorTemp.G, colorTemp.B)
         TextBox2.Text = strForm3TextBox2
 
         '16進数変換で色を設定する
-        sirp = colorThumbnailVirtualFontColor
-        strForm3TextBox13 = String.Format("#{0:X2}{1:X2}{2:X2}", sirp.R, sirp.G, sirp.B)
+        colorTemp = colorThumbnailVirtualFontColor
+        strForm3TextBox13 = String.Format("#{0:X2}{1:X2}{2:X2}", colorTemp.R, colorTemp.G, colorTemp.B)
         TextBox13.Text = strForm3TextBox13
 
         If appSettings.flagForm3CheckBox1 = True Then
@@ -503,11 +503,11 @@ Public Class Form3
         cd.SolidColorOnly = False
         cd.CustomColors = cust
         If cd.ShowDialog() = DialogResult.OK Then
-            Dim sirp As Drawing.Color
-            sirp = cd.Color
+            Dim colorTemp As Drawing.Color
+            colorTemp = cd.Color
             ' Only R, G and B are written, giving "#RRGGBB", which meets the seven-character rule
             ' in Button1_Click.
-            TextBox9.Text = String.Format("#{0:X2}{1:X2}{2:X2}", sirp.R, sirp.G, sirp.B)
+            TextBox9.Text = String.Format("#{0:X2}{1:X2}{2:X2}", colorTemp.R, colorTemp.G, colorTemp.B)
         End If
 
     End Sub
@@ -526,9 +526,9 @@ Public Class Form3
         cd.SolidColorOnly = False
         cd.CustomColors = cust
         If cd.ShowDialog() = DialogResult.OK Then
-            Dim sirp As Drawing.Color
-            sirp = cd.Color
-            TextBox10.Text = String.Format("#{0:X2}{1:X2}{2:X2}", sirp.R, sirp.G, sirp.B)
+            Dim colorTemp As Drawing.Color
+            colorTemp = cd.Color
+            TextBox10.Text = String.Format("#{0:X2}{1:X2}{2:X2}", colorTemp.R, colorTemp.G, colorTemp.B)
         End If
 
     End Sub
@@ -547,9 +547,9 @@ Public Class Form3
         cd.SolidColorOnly = False
         cd.CustomColors = cust
         If cd.ShowDialog() = DialogResult.OK Then
-            Dim sirp As Drawing.Color
-            sirp = cd.Color
-            TextBox11.Text = String.Format("#{0:X2}{1:X2}{2:X2}", sirp.R, sirp.G, sirp.B)
+            Dim colorTemp As Drawing.Color
+            colorTemp = cd.Color
+            TextBox11.Text = String.Format("#{0:X2}{1:X2}{2:X2}", colorTemp.R, colorTemp.G, colorTemp.B)
         End If
 
     End Sub
@@ -568,9 +568,9 @@ Public Class Form3
         cd.SolidColorOnly = False
         cd.CustomColors = cust
         If cd.ShowDialog() = DialogResult.OK Then
-            Dim sirp As Drawing.Color
-            sirp = cd.Color
-            TextBox12.Text = String.Format("#{0:X2}{1:X2}{2:X2}", sirp.R, sirp.G, sirp.B)
+            Dim colorTemp As Drawing.Color
+            colorTemp = cd.Color
+            TextBox12.Text = String.Format("#{0:X2}{1:X2}{2:X2}", colorTemp.R, colorTemp.G, colorTemp.B)
         End If
 
     End Sub
@@ -699,9 +699,9 @@ Public Class Form3
         cd.SolidColorOnly = False
         cd.CustomColors = cust
         If cd.ShowDialog() = DialogResult.OK Then
-            Dim sirp As Drawing.Color
-            sirp = cd.Color
-            TextBox2.Text = String.Format("#{0:X2}{1:X2}{2:X2}", sirp.R, sirp.G, sirp.B)
+            Dim colorTemp As Drawing.Color
+            colorTemp = cd.Color
+            TextBox2.Text = String.Format("#{0:X2}{1:X2}{2:X2}", colorTemp.R, colorTemp.G, colorTemp.B)
         End If
     End Sub
 
@@ -720,9 +720,9 @@ Public Class Form3
         cd.SolidColorOnly = False
         cd.CustomColors = cust
         If cd.ShowDialog() = DialogResult.OK Then
-            Dim sirp As Drawing.Color
-            sirp = cd.Color
-            TextBox13.Text = String.Format("#{0:X2}{1:X2}{2:X2}", sirp.R, sirp.G, sirp.B)
+            Dim colorTemp As Drawing.Color
+            colorTemp = cd.Color
+            TextBox13.Text = String.Format("#{0:X2}{1:X2}{2:X2}", colorTemp.R, colorTemp.G, colorTemp.B)
         End If
     End Sub
 
