@@ -266,32 +266,31 @@ Partial Public Class Form1
 
     End Sub
     Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim a As String
+        Dim strFolderPath As String
         Dim trimedPath As String
-        Dim intOldSelectingIndex As String
+        Dim strOldSelectedFolderPath As String
         If System.IO.Directory.Exists(appSettings.strCurrentDirectoryPathButton1Click) = True Then
-            a = appSettings.strCurrentDirectoryPathButton1Click
-            trimedPath = System.IO.Path.GetPathRoot(a)
-            intOldSelectingIndex = ""
-            ' This holds the folder path, not an index. It is filled only when the list box index
-            ' still matches the one saved last time, so the check below can tell whether this jump
-            ' left the selected folder unchanged.
+            strFolderPath = appSettings.strCurrentDirectoryPathButton1Click
+            trimedPath = System.IO.Path.GetPathRoot(strFolderPath)
+            strOldSelectedFolderPath = ""
+            ' It is filled only when the list box index still matches the one saved last time, so
+            ' the check below can tell whether this jump left the selected folder unchanged.
             If intDirListBox1CurrentIndex = DirListBox1.SelectedIndex Then
-                intOldSelectingIndex = CStr(arrDirListBox1FolderPathCollection(intDirListBox1CurrentIndex))
+                strOldSelectedFolderPath = CStr(arrDirListBox1FolderPathCollection(intDirListBox1CurrentIndex))
             End If
 
 
             DriveListBox1.Drive = trimedPath
-            DirListBox1.Path = a
+            DirListBox1.Path = strFolderPath
 
             intDirListBox1CurrentIndex = DirListBox1.SelectedIndex
             FuncDirListBoxFoldersPathSave()
             ' The selected folder is unchanged, so the list is redrawn here. If the path differs,
             ' nothing in this method redraws it.
-            If intOldSelectingIndex = arrDirListBox1FolderPathCollection(intDirListBox1CurrentIndex) Then
-                strCurrentFolderPath = a
+            If strOldSelectedFolderPath = arrDirListBox1FolderPathCollection(intDirListBox1CurrentIndex) Then
+                strCurrentFolderPath = strFolderPath
                 flagBookMarkListOpen = False
-                FuncBeforeRedrawListView2(1, a, "", Nothing, Nothing)
+                FuncBeforeRedrawListView2(1, strFolderPath, "", Nothing, Nothing)
                 strStatusBarTextFolderOrList = "フォルダ"
             End If
 
