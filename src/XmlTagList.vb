@@ -625,15 +625,13 @@ Module XMLModule1
 
     Public Function FuncCheckConsistencyXML(arr As ArrayList) As Boolean
         Dim BoolTagName As New ClassTag
-        ' arr22 is the same list as arr, not a copy, so the pair removals below change the
-        ' caller's list.
-        Dim arr22 As ArrayList = arr
+        ' The pair removals below change the caller's list, not a copy.
         Dim flagCheck(BoolTagName.hashTableTagName.Count + 2) As Boolean
-        If CType(arr22(0), ClassTag).intKinds = 998 Then
-            FuncDeleteFromArrayList(arr22, 0, 0)
+        If CType(arr(0), ClassTag).intKinds = 998 Then
+            FuncDeleteFromArrayList(arr, 0, 0)
         End If
 
-        Call FuncShowArrayList(arr22)
+        Call FuncShowArrayList(arr)
         For i As Integer = 0 To BoolTagName.hashTableTagName.Count
             flagCheck(i) = False
         Next
@@ -645,25 +643,25 @@ Module XMLModule1
         ' Each pass tries every kinds value from 0 to hashTableTagName.Count + 1. Looping stops
         ' once a pass removes nothing, and the text balances only if the list ends empty.
         Do
-            arr3 = CType(arr22.Clone, ArrayList)
+            arr3 = CType(arr.Clone, ArrayList)
             flagFinish = True
             For i As Integer = 0 To BoolTagName.hashTableTagName.Count + 1
                 If flagCheck(i) = False Then
                     flagFinish = False
 
                     Dim flagErr As Boolean = False
-                    If FuncCheckIsThereKindsFromArrayList(arr22, i, flagErr) = False And flagErr = False Then
+                    If FuncCheckIsThereKindsFromArrayList(arr, i, flagErr) = False And flagErr = False Then
                         flagCheck(i) = True
                     ElseIf flagErr Then
                         Return False
                     End If
                 End If
             Next
-        Loop While flagFinish = False AndAlso arr3.Count <> arr22.Count
+        Loop While flagFinish = False AndAlso arr3.Count <> arr.Count
         '対象がなくなる 配列が変わった（「処理をしていないタグがあった」の意味）
 
-        If arr22.Count > 0 Then
-            FuncShowArrayList(arr22)
+        If arr.Count > 0 Then
+            FuncShowArrayList(arr)
 
             Return False
         Else
@@ -674,22 +672,21 @@ Module XMLModule1
     ''' Returns True only if no errors were counted and every tag pairs up.
     ''' </summary>
     Public Function FuncParseTags(text As String, index As Integer) As Boolean
-        Dim text2 As String = text
         Dim tag As New ClassTag
         ' CR and LF are removed so a tag split over lines is read as one.
-        text2 = text2.Replace(ControlChars.Cr, "")
-        text2 = text2.Replace(ControlChars.Lf, "")
-        While text2.Length > 0
-            If Char.IsWhiteSpace(text2(0)) Or text2(0) = vbTab Then
+        text = text.Replace(ControlChars.Cr, "")
+        text = text.Replace(ControlChars.Lf, "")
+        While text.Length > 0
+            If Char.IsWhiteSpace(text(0)) Or text(0) = vbTab Then
                 '区切り文字毎に作成
-                If tag.FuncOneCharErase(text2) = False Then
+                If tag.FuncOneCharErase(text) = False Then
                     Exit While
                 End If
             End If
-            If text2(0) = "<" Then
+            If text(0) = "<" Then
                 Dim s1 As New ClassTag
 
-                If s1.FuncGetTagWhole(text2) = False Then
+                If s1.FuncGetTagWhole(text) = False Then
                     Exit While
                 End If
                 arrayCs.Add(s1)
@@ -698,7 +695,7 @@ Module XMLModule1
 
             Else
                 Dim s1 As New ClassTag
-                If s1.FuncGetErrorPart(text2) = False Then
+                If s1.FuncGetErrorPart(text) = False Then
                     Exit While
                 End If
                 '名前のkinds
@@ -716,7 +713,7 @@ Module XMLModule1
 
             End If
         End While
-        Dim sLen = text2.Length
+        Dim sLen = text.Length
         Dim errorCount As Integer = 0
         ' One error is counted per tag whose attribute parts are out of order, one per message in
         ' each attribute's listErrMessage, and one per kinds 999 item.
