@@ -659,18 +659,18 @@ Partial Public Class Form1
 
     Private Sub Form1_Move(sender As Object, e As System.EventArgs) Handles Me.Move
 
-        Static k As Integer = 0
+        Static intMoveCount As Integer = 0
 
 
         'forms1_shownがtrueでないとスプリッタの値は正しくないことがあるので保存しない
-        If k Mod 10 = 0 And flagForm1_Shown = True And WindowState <> FormWindowState.Maximized And WindowState <> FormWindowState.Minimized Then
+        If intMoveCount Mod 10 = 0 And flagForm1_Shown = True And WindowState <> FormWindowState.Maximized And WindowState <> FormWindowState.Minimized Then
             appSettings.intForm1PosX = Me.Left
             appSettings.intForm1PosY = Me.Top
         End If
-        k += 1
+        intMoveCount += 1
         ' Wraps before Integer overflow; 1,000,000 is a multiple of 10, so the every-tenth pattern
         ' continues across the wrap.
-        If k >= 1000000 Then k = 0
+        If intMoveCount >= 1000000 Then intMoveCount = 0
 
     End Sub
 

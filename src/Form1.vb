@@ -373,12 +373,12 @@ Partial Public Class Form1
     Private Sub ListBox1_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ListBox1.KeyDown
         If e.KeyCode = Keys.Enter Then
             If ListBox1.SelectedItem <> Nothing Then
-                Dim x1 As String
+                Dim strSubFolderName As String
                 strOldCurrentFolderPath = strCurrentFolderPath
-                x1 = ListBox1.SelectedItem.ToString
+                strSubFolderName = ListBox1.SelectedItem.ToString
                 ' The selected name is treated as a subfolder of the current path. If loading it
                 ' fails, the previous folder is restored and listed again.
-                strCurrentFolderPath = strCurrentFolderPath & "\" & x1
+                strCurrentFolderPath = strCurrentFolderPath & "\" & strSubFolderName
                 If FuncAddListBox(strCurrentFolderPath) = False Then
                     strCurrentFolderPath = strOldCurrentFolderPath
                     FuncAddListBox(strCurrentFolderPath)
