@@ -747,9 +747,9 @@ Partial Public Class Form1
 
                     'リストビューをダブルクリックしたら、前後の設定に合わせて表示する
                     ListBox2.SetSelected(ListView3.SelectedItems(0).Index, True)
-                    ' SubItems(1) holds the full path, so ListView3 items need at least two
+                    ' The FilePath column holds the full path, so ListView3 items need at least two
                     ' subitems.
-                    Dim fullNameString As String = .SelectedItems(0).SubItems(1).Text
+                    Dim fullNameString As String = .SelectedItems(0).SubItems(entListView3FileNumber.FilePath).Text
                     f2.ShowPicture(fullNameString)
 
                 Else
